@@ -439,7 +439,7 @@ ErrorHandler:
                 While (Trim(line) = "")
                     bookmarkIndex = bookmarkIndex + 1
                     line = textStream.ReadLine
-                    If (textStream.EndOfStream) Then
+                    If (textStream.EndOfStream) AndAlso (Trim(line) = "") Then
                         lineNumber = 14
                         done = False
                         bookmarkIndex = 1

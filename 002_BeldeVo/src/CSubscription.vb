@@ -152,7 +152,7 @@ L0:
         Dim lastCutoff As String = GetSetting(YSUtil_GetAppTitle(), m_subscriber.RegistryName, "LastCutoffTime", "")
         ' On the very first run there is no stored cutoff, so the window is only one second wide.
         ' Example: at 10:05:00 the lower bound is 10:04:59, so older items are never picked up.
-        If lastCutoff = "" Then lastCutoff = DateAdd(DateInterval.Second, -1, nowDT)
+        If lastCutoff = "" Then lastCutoff = DateAdd(DateInterval.Second, -1, CDate(nowDT))
         ' The order of these two writes matters. The old cutoff becomes the lower bound for this
         ' run, and the current time becomes the upper bound. The Fill methods read both values
         ' back from the registry, so both must be saved before GetNextFolderItem runs. Example: if

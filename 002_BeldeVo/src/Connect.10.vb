@@ -223,7 +223,7 @@ L0:
 
     End Function
     Public Function FetchEngineVersion() As String _
-    Implements IEngineAPI.FetchEngineVersion
+    Implements IEngineAPI.FetchEngineVersion, ITutis.FetchEngineVersion
         ' A failing statement is skipped, and the rest of the string is still built.
         On Error Resume Next
         Dim strVersionInfo As String
@@ -289,7 +289,7 @@ L0:
     End Function
 
     Public Function FetchModuleDetails(Optional ByVal moduleName As String = "") As String _
-         Implements IEngineAPI.FetchModuleDetails
+         Implements IEngineAPI.FetchModuleDetails, ITutis.FetchModuleDetails
         ' Produces a string in the form RegistryName;Friendly Name;Version for the requested module.  If
         ' no argument is passed in the module name, then a semicolon delimited string for all known modules
         ' is passed back in a similar format.  The modules are
@@ -337,7 +337,7 @@ L1:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware.FetchEnabledModuleDetails")
     End Function
 
-    Public Function DisableOneModule(theModuleName As String) As Boolean
+    Public Function DisableOneModule(theModuleName As String) As Boolean Implements ITutis.DisableOneModule
         Dim oModuleRecord As CModuleRecord = Nothing
         Dim oYSModule As IModuleAPI = Nothing
         ' Disables a single addin.
@@ -410,7 +410,7 @@ L0:
         ' function for handling. The response from the other modules passed back to the caller of this function.
         ' This is a wrapper function.
         Dim sResponse As String
-        sResponse = IEngineAPI_YSSendMessageToModule(moduleRegistryName, theMessage)
+        sResponse = YSSendMessageToModule(moduleRegistryName, theMessage)
         Return sResponse
     End Function
 
@@ -423,7 +423,7 @@ L0:
         ' Placeholder function required by the IModuleAPI
     End Sub
 
-    Private Sub m_olExplorers_NewExplorer(ByVal Explorer As Outlook.Explorer)
+    Private Sub m_olExplorers_NewExplorer(ByVal Explorer As Outlook.Explorer) Handles m_olExplorers.NewExplorer
         If Explorer IsNot Nothing Then
             WriteToLog("NewExplorer", "New Explorer with caption: " & Explorer.Caption, "Engine")
         End If

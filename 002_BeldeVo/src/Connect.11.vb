@@ -6,7 +6,6 @@ Imports ElnetoShared
 Imports ElnetoInterfaceEngine
 Imports ElnetoEngineInterface
 Imports Outlook = Microsoft.Office.Interop.Outlook
-Imports System.Windows.Forms.Control
 Imports System.Drawing
 Imports office = Microsoft.Office.Core
 

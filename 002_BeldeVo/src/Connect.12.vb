@@ -34,7 +34,7 @@ Partial Public Class Connect
     ''' item has finished loading, and for anything but a note restarts the one shared timer that
     ''' does the later work.
     ''' </summary>
-    Private Sub z_inspectors_NewInspector(ByVal inspector As Microsoft.Office.Interop.Outlook.Inspector)
+    Private Sub z_inspectors_NewInspector(ByVal inspector As Microsoft.Office.Interop.Outlook.Inspector) Handles z_inspectors.NewInspector
         On Error GoTo EH
 
         ' These counters count per window, so they start at zero for each new one.
@@ -149,7 +149,7 @@ EH2:
         End If
     End Function
 
-    Private Sub m_inspectorButtonSaveAndClose_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub m_inspectorButtonSaveAndClose_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles m_inspectorButtonSaveAndClose.Click
         On Error GoTo EH
 
         ' Suppresses the built-in action so only the save-and-close below runs.

@@ -34,7 +34,7 @@ Partial Public Class Connect
         nsTemp = m_olApp.GetNamespace("MAPI")
         WriteToLog("ExitOutlook", "Closing Outlook windows", "Engine")
         nsTemp.Logoff()
-        m_olApp.Quit()
+        CType(m_olApp, Outlook._Application).Quit()
 
         Return True
 
@@ -47,11 +47,11 @@ CatchException:
 
 #Region "m_olApp Events"
 
-    Private Sub m_olApp_Reminder(ByVal Item As Object)
+    Private Sub m_olApp_Reminder(ByVal Item As Object) Handles m_olApp.Reminder
         ItemEvent(EventSelectors.EventSelectorType.olItemReminder, Item, False)
     End Sub
 
-    Private Sub m_olApp_ItemSend(ByVal Item As Object, ByRef Cancel As Boolean)
+    Private Sub m_olApp_ItemSend(ByVal Item As Object, ByRef Cancel As Boolean) Handles m_olApp.ItemSend
         ItemEvent(EventSelectors.EventSelectorType.olItemSend, Item, Cancel)
     End Sub
 
@@ -59,19 +59,19 @@ CatchException:
 
 #Region "Folder Events"
 
-    Private Sub m_olFolders_FolderAdd(ByVal Folder As Outlook.MAPIFolder)
+    Private Sub m_olFolders_FolderAdd(ByVal Folder As Outlook.MAPIFolder) Handles m_olFolders.FolderAdd
         ' Any folder add, change or remove writes "True" to both flush keys. Nothing in this class
         ' clears them.
         SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "FlushOutlookFolderCache", CStr(True))
         SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "FlushOutlookFolderCacheSIO", CStr(True))
     End Sub
 
-    Private Sub m_olFolders_FolderChange(ByVal Folder As Outlook.MAPIFolder)
+    Private Sub m_olFolders_FolderChange(ByVal Folder As Outlook.MAPIFolder) Handles m_olFolders.FolderChange
         SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "FlushOutlookFolderCache", CStr(True))
         SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "FlushOutlookFolderCacheSIO", CStr(True))
     End Sub
 
-    Private Sub m_olFolders_FolderRemove()
+    Private Sub m_olFolders_FolderRemove() Handles m_olFolders.FolderRemove
         SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "FlushOutlookFolderCache", CStr(True))
         SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "FlushOutlookFolderCacheSIO", CStr(True))
     End Sub
@@ -80,7 +80,7 @@ CatchException:
 
 #Region "m_rdoStore Events"
 
-    Private Sub m_rdoStore_OnMessageCreatedEx(ByVal EntryID As String, ByVal ParentEntryID As String)
+    Private Sub m_rdoStore_OnMessageCreatedEx(ByVal EntryID As String, ByVal ParentEntryID As String) Handles m_rdoStore.OnMessageCreatedEx
         On Error GoTo CatchException
 
         ' Mail in folders that are not mapped is dropped here, before any item lookup.
@@ -103,7 +103,7 @@ CatchException:
         Exit Sub
     End Sub
 
-    Private Sub m_rdoStore_OnMessageMoved3(ByVal EntryID As String, ByVal OldParentEntryId As String, ByVal NewParentEntryID As String, ByVal OldEntryID As String)
+    Private Sub m_rdoStore_OnMessageMoved3(ByVal EntryID As String, ByVal OldParentEntryId As String, ByVal NewParentEntryID As String, ByVal OldEntryID As String) Handles m_rdoStore.OnMessageMoved3
         On Error GoTo CatchException
 
         WriteToLog("OnMessageMovedEx", "Item moved in default store", "Engine")
@@ -138,7 +138,7 @@ CatchException:
 
 #Region "m_rdoSharedItems Events"
 
-    Private Sub m_rdoSharedItems_ItemAdd(ByVal Item As RDOMail)
+    Private Sub m_rdoSharedItems_ItemAdd(ByVal Item As RDOMail) Handles m_rdoSharedItems1.ItemAdd, m_rdoSharedItems2.ItemAdd, m_rdoSharedItems3.ItemAdd, m_rdoSharedItems4.ItemAdd, m_rdoSharedItems5.ItemAdd, m_rdoSharedItems6.ItemAdd, m_rdoSharedItems7.ItemAdd, m_rdoSharedItems8.ItemAdd, m_rdoSharedItems9.ItemAdd, m_rdoSharedItems10.ItemAdd
         On Error GoTo CatchException
 
         ' The item lives outside the default store, so the parent folder's StoreID is passed to

@@ -1,6 +1,5 @@
 Option Explicit On
 
-Imports ElnetoInterfaceEngine.IEngineAPI
 Imports Microsoft.Office.Core
 
 Partial Public Class Connect
@@ -201,249 +200,249 @@ Partial Public Class Connect
     ''' the buttons differ only in the ctrl they pass. Any per-button behaviour has to be decided
     ''' from ctrl, not from which of these methods ran.
     ''' </summary>
-    Private Sub z_explorerButton1_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton1_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton1.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
     ''' <summary>
     ''' Same forwarding as button 1. CancelDefault stays ByRef so the value seen by Office is the
     ''' one left in it after ExplorerButtonClick returns.
     ''' </summary>
-    Private Sub z_explorerButton2_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton2_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton2.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton3_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton3_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton3.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton4_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton4_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton4.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton5_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton5_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton5.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton6_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton6_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton6.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton7_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton7_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton7.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton8_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton8_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton8.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton9_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton9_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton9.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton10_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton10_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton10.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton11_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton11_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton11.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton12_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton12_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton12.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton13_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton13_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton13.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton14_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton14_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton14.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton15_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton15_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton15.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton16_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton16_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton16.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton17_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton17_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton17.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton18_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton18_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton18.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton19_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton19_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton19.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton20_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton20_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton20.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton21_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton21_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton21.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton22_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton22_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton22.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton23_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton23_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton23.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton24_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton24_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton24.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton25_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton25_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton25.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton26_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton26_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton26.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton27_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton27_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton27.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton28_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton28_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton28.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton29_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton29_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton29.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton30_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton30_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton30.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton31_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton31_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton31.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton32_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton32_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton32.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton33_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton33_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton33.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton34_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton34_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton34.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton35_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton35_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton35.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton36_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton36_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton36.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton37_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton37_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton37.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton38_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton38_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton38.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton39_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton39_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton39.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton40_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton40_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton40.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton41_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton41_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton41.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton42_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton42_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton42.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton43_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton43_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton43.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton44_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton44_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton44.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton45_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton45_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton45.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton46_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton46_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton46.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton47_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton47_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton47.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton48_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton48_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton48.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton49_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton49_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton49.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton50_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton50_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton50.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton51_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton51_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton51.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton52_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton52_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton52.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton53_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton53_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton53.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton54_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton54_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton54.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton55_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton55_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton55.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton56_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton56_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton56.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton57_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton57_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton57.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton58_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton58_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton58.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton59_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton59_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton59.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton60_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton60_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton60.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton61_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton61_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton61.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton62_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton62_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton62.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton63_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton63_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton63.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton64_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton64_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton64.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton65_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton65_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton65.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton66_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton66_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton66.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton67_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton67_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton67.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton68_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton68_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton68.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton69_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton69_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton69.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton70_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton70_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton70.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton71_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton71_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton71.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton72_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton72_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton72.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton73_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton73_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton73.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton74_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton74_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton74.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton75_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton75_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton75.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton76_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton76_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton76.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton77_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton77_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton77.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
-    Private Sub z_explorerButton78_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton78_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton78.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
     ''' <summary>
     ''' This is the last handler and matches the "SS:79" branch in UnmapExplorerButton. A button
     ''' numbered past 79 would have neither a handler here nor a way to be unmapped.
     ''' </summary>
-    Private Sub z_explorerButton79_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub z_explorerButton79_Click(ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles z_explorerButton79.Click
         ExplorerButtonClick(ctrl, CancelDefault)
     End Sub
 

@@ -163,7 +163,7 @@ Partial Public Class Connect
                 lineNum = 54
                 For y = 0 To m_VolLicx.UserAllowedToRunProfiles.Count - 1
                     If mapiProfile <> "" Then
-                        If YSUtil_Compare(mapiProfile, m_VolLicx.UserAllowedToRunProfiles(y)) > 0 Then
+                        If Compare(mapiProfile, m_VolLicx.UserAllowedToRunProfiles(y)) > 0 Then
                             bHasProfile = True
                         End If
                     End If

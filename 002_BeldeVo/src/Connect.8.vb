@@ -126,7 +126,7 @@ Err_Routine:
     ''' reach the handlers below. Loading a second item of the same type replaces the first, and the
     ''' first item's later Close is then no longer handled.
     ''' </summary>
-    Private Sub m_olApp_ItemLoad(ByVal Item As Object)
+    Private Sub m_olApp_ItemLoad(ByVal Item As Object) Handles m_olApp.ItemLoad
         On Error GoTo Err_Routine
 
         ' Item is late-bound, so an object without a Class member raises here and ends in the
@@ -221,7 +221,7 @@ Err_Routine:
     ''' at 800. Cancel is never set, so the item always opens. The same body is repeated in every
     ''' Open handler below, so a change to the wait logic must be made in all of them.
     ''' </summary>
-    Private Sub m_olMailItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olMailItem_Open(ByRef Cancel As Boolean) Handles m_olMailItem.Open
         On Error GoTo Err_Routine
 
         ' Used in both the log and the error caption, so each copy names its own item type.
@@ -249,7 +249,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olMailItem_Close()
+    Private Sub m_olMailItem_Close() Handles m_olMailItem.Close
         ' The COM object is released before the field is cleared, since afterwards no reference to
         ' it remains here. Clearing the WithEvents field also disconnects this handler pair.
         Call YSUtil_DestroyComObject(m_olMailItem)
@@ -261,7 +261,7 @@ Err_Routine:
         ' later point.
         System.GC.Collect()
     End Sub
-    Private Sub m_olPostItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olPostItem_Open(ByRef Cancel As Boolean) Handles m_olPostItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "PostItem"
@@ -284,7 +284,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olPostItem_Close()
+    Private Sub m_olPostItem_Close() Handles m_olPostItem.Close
         Call YSUtil_DestroyComObject(m_olPostItem)
         m_olPostItem = Nothing
 
@@ -292,7 +292,7 @@ Err_Routine:
 
         System.GC.Collect()
     End Sub
-    Private Sub m_olAppointmentItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olAppointmentItem_Open(ByRef Cancel As Boolean) Handles m_olAppointmentItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "AppointmentItem"
@@ -317,7 +317,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olAppointmentItem_Close()
+    Private Sub m_olAppointmentItem_Close() Handles m_olAppointmentItem.Close
         Call YSUtil_DestroyComObject(m_olAppointmentItem)
         m_olAppointmentItem = Nothing
 
@@ -325,7 +325,7 @@ Err_Routine:
 
         System.GC.Collect()
     End Sub
-    Private Sub m_olMeetingItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olMeetingItem_Open(ByRef Cancel As Boolean) Handles m_olMeetingItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "MeetingItem"
@@ -349,7 +349,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olMeetingItem_Close()
+    Private Sub m_olMeetingItem_Close() Handles m_olMeetingItem.Close
         Call YSUtil_DestroyComObject(m_olMeetingItem)
         m_olMeetingItem = Nothing
 
@@ -357,7 +357,7 @@ Err_Routine:
 
         System.GC.Collect()
     End Sub
-    Private Sub m_olTaskItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olTaskItem_Open(ByRef Cancel As Boolean) Handles m_olTaskItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "TaskItem"
@@ -381,7 +381,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olTaskItem_Close()
+    Private Sub m_olTaskItem_Close() Handles m_olTaskItem.Close
         Call YSUtil_DestroyComObject(m_olTaskItem)
         m_olTaskItem = Nothing
 
@@ -390,7 +390,7 @@ Err_Routine:
         System.GC.Collect()
     End Sub
 
-    Private Sub m_olTaskRequestAcceptItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olTaskRequestAcceptItem_Open(ByRef Cancel As Boolean) Handles m_olTaskRequestAcceptItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "TaskRequestAcceptItem"
@@ -414,7 +414,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olTaskRequestAcceptItem_Close()
+    Private Sub m_olTaskRequestAcceptItem_Close() Handles m_olTaskRequestAcceptItem.Close
         Call YSUtil_DestroyComObject(m_olTaskRequestAcceptItem)
         m_olTaskRequestAcceptItem = Nothing
 
@@ -423,7 +423,7 @@ Err_Routine:
         System.GC.Collect()
     End Sub
 
-    Private Sub m_olTaskRequestDeclineItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olTaskRequestDeclineItem_Open(ByRef Cancel As Boolean) Handles m_olTaskRequestDeclineItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "TaskREquestDeclineItem"
@@ -447,7 +447,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olTaskRequestDeclineItem_Close()
+    Private Sub m_olTaskRequestDeclineItem_Close() Handles m_olTaskRequestDeclineItem.Close
         Call YSUtil_DestroyComObject(m_olTaskRequestDeclineItem)
         m_olTaskRequestDeclineItem = Nothing
 
@@ -455,7 +455,7 @@ Err_Routine:
 
         System.GC.Collect()
     End Sub
-    Private Sub m_olTaskRequestItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olTaskRequestItem_Open(ByRef Cancel As Boolean) Handles m_olTaskRequestItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "TaskRequestItem"
@@ -479,7 +479,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olTaskRequestItem_Close()
+    Private Sub m_olTaskRequestItem_Close() Handles m_olTaskRequestItem.Close
         Call YSUtil_DestroyComObject(m_olTaskRequestItem)
         m_olTaskRequestItem = Nothing
 
@@ -487,7 +487,7 @@ Err_Routine:
 
         System.GC.Collect()
     End Sub
-    Private Sub m_olTaskRequestUpdateItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olTaskRequestUpdateItem_Open(ByRef Cancel As Boolean) Handles m_olTaskRequestUpdateItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "TaskRequestUpdateItem"
@@ -511,7 +511,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olTaskRequestUpdateItem_Close()
+    Private Sub m_olTaskRequestUpdateItem_Close() Handles m_olTaskRequestUpdateItem.Close
         Call YSUtil_DestroyComObject(m_olTaskRequestUpdateItem)
         m_olTaskRequestUpdateItem = Nothing
 
@@ -519,7 +519,7 @@ Err_Routine:
 
         System.GC.Collect()
     End Sub
-    Private Sub m_olContactItem_Open(ByRef Cancel As Boolean)
+    Private Sub m_olContactItem_Open(ByRef Cancel As Boolean) Handles m_olContactItem.Open
         On Error GoTo Err_Routine
 
         Const ourItemClass As String = "ContactItem"
@@ -543,7 +543,7 @@ Err_Routine:
 Err_Routine:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware." & ourItemClass & ".OpenEvent")
     End Sub
-    Private Sub m_olContactItem_Close()
+    Private Sub m_olContactItem_Close() Handles m_olContactItem.Close
         Call YSUtil_DestroyComObject(m_olContactItem)
         m_olContactItem = Nothing
 

@@ -121,7 +121,9 @@ Partial Public Class Connect
     ''' overflow checks on, subtracting two readings taken across that point can raise
     ''' OverflowException.
     ''' </summary>
-    Private Declare Ansi Function GetTickCount Lib "kernel32" () As Integer
+    Private Shared Function GetTickCount() As Integer
+        Return Environment.TickCount
+    End Function
 #End Region
 
 End Class

@@ -10,6 +10,7 @@ Imports ElnetoShared
 
 Friend Module Global_Renamed
     Public Const m_section = "ElnetoSoftware"
+    Public Const c_csElnetoSoftware = m_section
     Public Const m_sectionWord = "ElnetoSoftwareWord"
     Public Const m_friendlyName = "Elneto Software Add-Ins"
     Public Const m_logFileName = "ElnetoSoftwareLog.txt"
@@ -148,7 +149,7 @@ L0:
         ' Take care in using this function, it doesn't fill in the entire SYSTEMTIME structure.  Only the 1-6 values.
         theSystemTime.wYear = Year(theDate)
         theSystemTime.wMonth = Month(theDate)
-        theSystemTime.wDay = Day(theDate)
+        theSystemTime.wDay = DateAndTime.Day(theDate)
         theSystemTime.wHour = Hour(theDate)
         theSystemTime.wMinute = Minute(theDate)
         theSystemTime.wSecond = Second(theDate)

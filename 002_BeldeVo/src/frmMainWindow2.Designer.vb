@@ -135,7 +135,7 @@ Partial Class frmMainWindow2
         'pictWindowTopper
         '
         Me.pictWindowTopper.BackColor = System.Drawing.Color.DarkOrange
-        Me.pictWindowTopper.Image = Global.BeldeVo.My.Resources.ElnetoSoftwareTopper3
+        Me.pictWindowTopper.Image = Global.BeldeVo.Resources.ElnetoSoftwareTopper3
         Me.pictWindowTopper.Location = New System.Drawing.Point(0, 0)
         Me.pictWindowTopper.Name = "pictWindowTopper"
         Me.pictWindowTopper.Size = New System.Drawing.Size(792, 71)

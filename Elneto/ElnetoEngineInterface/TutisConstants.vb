@@ -1,0 +1,6 @@
+Namespace ElnetoEngineInterface
+
+    Public Class TutisConstants
+    End Class
+
+End Namespace

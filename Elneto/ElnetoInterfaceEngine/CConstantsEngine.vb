@@ -1,0 +1,6 @@
+Namespace ElnetoInterfaceEngine
+
+    Public Class CConstantsEngine
+    End Class
+
+End Namespace

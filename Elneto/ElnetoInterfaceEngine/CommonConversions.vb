@@ -1,0 +1,6 @@
+Namespace ElnetoInterfaceEngine
+
+    Public Class CommonConversions
+    End Class
+
+End Namespace

@@ -1,0 +1,6 @@
+Namespace ElnetoInterfaceEngine
+
+    Public Class CommonShared
+    End Class
+
+End Namespace

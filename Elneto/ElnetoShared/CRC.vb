@@ -1,0 +1,6 @@
+Namespace ElnetoShared
+
+    Public Class CRC
+    End Class
+
+End Namespace

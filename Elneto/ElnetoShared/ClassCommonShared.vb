@@ -1,0 +1,6 @@
+Namespace ElnetoShared
+
+    Public Class ClassCommonShared
+    End Class
+
+End Namespace

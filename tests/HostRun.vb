@@ -1,0 +1,46 @@
+Imports System.IO
+
+' Runs the add-in folder's Outlook.exe (the host stand-in) as its own process, as the README
+' starts it, with the commands on standard input, a home folder of its own (settings and logs)
+' and a copy of the add-in folder that a test may change.
+Public Class HostRun
+    Public ReadOnly AddInFolder As String
+    Public ReadOnly HomeFolder As String
+
+    Public Sub New(Optional withTutis As Boolean = False)
+        Dim root As String = Path.Combine(Path.GetTempPath(), "beldevo-test-" & Guid.NewGuid().ToString("N"))
+        AddInFolder = Path.Combine(root, "addin")
+        HomeFolder = Path.Combine(root, "home")
+        Directory.CreateDirectory(HomeFolder)
+        Dim source As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "bin"))
+        For Each dir As String In Directory.GetDirectories(source, "*", SearchOption.AllDirectories)
+            Directory.CreateDirectory(dir.Replace(source, AddInFolder))
+        Next
+        Directory.CreateDirectory(AddInFolder)
+        For Each file As String In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
+            If Not withTutis AndAlso Path.GetFileName(file) = "Tutis.exe" Then Continue For
+            System.IO.File.Copy(file, file.Replace(source, AddInFolder))
+        Next
+    End Sub
+
+    ' Runs the host with these command lines and answers what it printed.
+    Public Function Run(ParamArray commands() As String) As String
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(AddInFolder, "Outlook.exe") & """ BeldeVo.Connect")
+        info.UseShellExecute = False
+        info.RedirectStandardInput = True
+        info.RedirectStandardOutput = True
+        info.RedirectStandardError = True
+        info.EnvironmentVariables("HOME") = HomeFolder
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using proc As Process = Process.Start(info)
+            Dim errors = proc.StandardError.ReadToEndAsync()
+            For Each command As String In commands
+                proc.StandardInput.WriteLine(command)
+            Next
+            proc.StandardInput.Close()
+            Dim output As String = proc.StandardOutput.ReadToEnd()
+            If Not proc.WaitForExit(120000) Then proc.Kill()
+            Return output & errors.Result
+        End Using
+    End Function
+End Class
