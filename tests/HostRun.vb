@@ -1,5 +1,8 @@
 Imports System.IO
 
+' Host runs and the windows share one X display: one test at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ' Runs the add-in folder's Outlook.exe (the host stand-in) as its own process, as the README
 ' starts it, with the commands on standard input, a home folder of its own (settings and logs)
 ' and a copy of the add-in folder that a test may change.
@@ -21,6 +24,26 @@ Public Class HostRun
             If Not withTutis AndAlso Path.GetFileName(file) = "Tutis.exe" Then Continue For
             System.IO.File.Copy(file, file.Replace(source, AddInFolder))
         Next
+    End Sub
+
+    ' The engine's log of the runs so far.
+    Public ReadOnly Property Log As String
+        Get
+            Dim file As String = Path.Combine(HomeFolder, ".config", "ElnetoSoftware", "ElnetoSoftwareLog.txt")
+            Return If(System.IO.File.Exists(file), System.IO.File.ReadAllText(file), "")
+        End Get
+    End Property
+
+    ' A setting of the host's profile ("Outlook"), as SaveSetting keeps it under Mono, for the
+    ' next run to read.
+    Public Sub SaveSetting(section As String, key As String, value As String)
+        Dim folder As String = Path.Combine(HomeFolder, ".mono", "registry", "CurrentUser", "software", "vb and vba program settings", "elnetosoftware - outlook", section.ToLowerInvariant())
+        Directory.CreateDirectory(folder)
+        Dim file As String = Path.Combine(folder, "values.xml")
+        Dim values As XElement = If(System.IO.File.Exists(file), XElement.Load(file), New XElement("values"))
+        values.Elements("value").Where(Function(v) v.@name = key).Remove()
+        values.Add(<value name=<%= key %> type="string"><%= value %></value>)
+        values.Save(file)
     End Sub
 
     ' Runs the host with these command lines and answers what it printed.

@@ -1,4 +1,6 @@
 ' Stand-in for the Redemption MAPI library (Interop.Redemption): the enumerations its callers read.
+Imports Outlook = Microsoft.Office.Interop.Outlook
+
 Namespace Redemption
 
     Public Enum TxStoreKind
@@ -9,8 +11,9 @@ Namespace Redemption
         skEAS
     End Enum
 
+    ' The values are Outlook's own, so that a folder type passes straight to the host.
     Public Enum rdoDefaultFolders
-        olFolderInbox
+        olFolderInbox = Outlook.OlDefaultFolders.olFolderInbox
     End Enum
 
     Public Enum rdoAccountType

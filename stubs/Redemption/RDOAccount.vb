@@ -1,18 +1,28 @@
 ' Stand-in for the Redemption MAPI library (Interop.Redemption): the accounts of the Outlook
-' stand-in's profile and their address entries.
+' stand-in's profile and their address entries. The stand-in's profile names no mail server (the
+' host sends and delivers mail itself), so the server of an account is empty.
+Imports Outlook = Microsoft.Office.Interop.Outlook
+
 Namespace Redemption
 
     Public Class RDOAccounts
 
+        Private ReadOnly m_session As RDOSession
+
+        Friend Sub New(ByVal session As RDOSession)
+            m_session = session
+        End Sub
+
         Public ReadOnly Property Count As Integer
             Get
-                Throw New NotImplementedException()
+                Return m_session.LoggedOnNamespace.Accounts.Count
             End Get
         End Property
 
+        ''' <summary>1-based, as Outlook's collections.</summary>
         Default Public ReadOnly Property Item(ByVal Index As Integer) As RDOAccount
             Get
-                Throw New NotImplementedException()
+                Return RDOAccount.FromOutlookAccount(m_session, m_session.LoggedOnNamespace.Accounts.Item(Index))
             End Get
         End Property
 
@@ -20,33 +30,64 @@ Namespace Redemption
 
     Public Class RDOAccount
 
+        Private ReadOnly m_session As RDOSession
+        Private ReadOnly m_account As Outlook.Account
+        Private ReadOnly m_accountType As rdoAccountType
+
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account, ByVal accountType As rdoAccountType)
+            m_session = session
+            m_account = theAccount
+            m_accountType = accountType
+        End Sub
+
+        ''' <summary>An Exchange account when the profile works against Exchange, else a POP3 account.</summary>
+        Friend Shared Function FromOutlookAccount(ByVal session As RDOSession, ByVal theAccount As Outlook.Account) As RDOAccount
+            If session.UsesExchange Then Return New RDOExchangeAccount(session, theAccount)
+            Return New RDOPOP3Account(session, theAccount)
+        End Function
+
         Public ReadOnly Property Name As String
             Get
-                Throw New NotImplementedException()
+                Return m_account.DisplayName
             End Get
         End Property
 
         Public ReadOnly Property AccountType As rdoAccountType
             Get
-                Throw New NotImplementedException()
+                Return m_accountType
             End Get
         End Property
 
+        ''' <summary>The type's name without its "at" prefix ("POP3", "Exchange"...).</summary>
         Public ReadOnly Property AccountTypeStr As String
             Get
-                Throw New NotImplementedException()
+                Return m_accountType.ToString().Substring(2)
             End Get
         End Property
 
         Public ReadOnly Property IsExchange As Boolean
             Get
-                Throw New NotImplementedException()
+                Return m_accountType = rdoAccountType.atExchange
             End Get
         End Property
 
         Public ReadOnly Property CurrentUser As RDOAddressEntry
             Get
-                Throw New NotImplementedException()
+                Return New RDOAddressEntry(m_account.DisplayName, m_account.SmtpAddress)
+            End Get
+        End Property
+
+        Friend ReadOnly Property OutlookAccount As Outlook.Account
+            Get
+                Return m_account
+            End Get
+        End Property
+
+        ''' <summary>The store the account's mail is delivered to, or Nothing.</summary>
+        Friend ReadOnly Property DeliveryStore As RDOStore
+            Get
+                If m_account.DeliveryStore Is Nothing Then Return Nothing
+                Return RDOStore.FromOutlookStore(m_session, m_account.DeliveryStore)
             End Get
         End Property
 
@@ -55,21 +96,25 @@ Namespace Redemption
     Public Class RDOPOP3Account
         Inherits RDOAccount
 
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account)
+            MyBase.New(session, theAccount, rdoAccountType.atPOP3)
+        End Sub
+
         Public ReadOnly Property SMTP_Server As String
             Get
-                Throw New NotImplementedException()
+                Return ""
             End Get
         End Property
 
         Public ReadOnly Property UserName As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.UserName
             End Get
         End Property
 
         Public ReadOnly Property SMTPAddress As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.SmtpAddress
             End Get
         End Property
 
@@ -78,21 +123,25 @@ Namespace Redemption
     Public Class RDOIMAPAccount
         Inherits RDOAccount
 
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account)
+            MyBase.New(session, theAccount, rdoAccountType.atIMAP)
+        End Sub
+
         Public ReadOnly Property IMAP_Server As String
             Get
-                Throw New NotImplementedException()
+                Return ""
             End Get
         End Property
 
         Public ReadOnly Property UserName As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.UserName
             End Get
         End Property
 
         Public ReadOnly Property SMTPAddress As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.SmtpAddress
             End Get
         End Property
 
@@ -101,21 +150,25 @@ Namespace Redemption
     Public Class RDOHTTPAccount
         Inherits RDOAccount
 
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account)
+            MyBase.New(session, theAccount, rdoAccountType.atHTTP)
+        End Sub
+
         Public ReadOnly Property Server As String
             Get
-                Throw New NotImplementedException()
+                Return ""
             End Get
         End Property
 
         Public ReadOnly Property UserName As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.UserName
             End Get
         End Property
 
         Public ReadOnly Property SMTPAddress As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.SmtpAddress
             End Get
         End Property
 
@@ -124,15 +177,19 @@ Namespace Redemption
     Public Class RDOLDAPAccount
         Inherits RDOAccount
 
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account)
+            MyBase.New(session, theAccount, rdoAccountType.atLDAP)
+        End Sub
+
         Public ReadOnly Property IMAP_Server As String
             Get
-                Throw New NotImplementedException()
+                Return ""
             End Get
         End Property
 
         Public ReadOnly Property UserName As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.UserName
             End Get
         End Property
 
@@ -141,21 +198,25 @@ Namespace Redemption
     Public Class RDOEASAccount
         Inherits RDOAccount
 
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account)
+            MyBase.New(session, theAccount, rdoAccountType.atEAS)
+        End Sub
+
         Public ReadOnly Property Server As String
             Get
-                Throw New NotImplementedException()
+                Return ""
             End Get
         End Property
 
         Public ReadOnly Property UserDisplayName As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.DisplayName
             End Get
         End Property
 
         Public ReadOnly Property Email As String
             Get
-                Throw New NotImplementedException()
+                Return OutlookAccount.SmtpAddress
             End Get
         End Property
 
@@ -164,15 +225,19 @@ Namespace Redemption
     Public Class RDOExchangeAccount
         Inherits RDOAccount
 
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account)
+            MyBase.New(session, theAccount, rdoAccountType.atExchange)
+        End Sub
+
         Public ReadOnly Property PrimaryStore As RDOStore
             Get
-                Throw New NotImplementedException()
+                Return DeliveryStore
             End Get
         End Property
 
         Public ReadOnly Property User As RDOAddressEntry
             Get
-                Throw New NotImplementedException()
+                Return CurrentUser
             End Get
         End Property
 
@@ -181,9 +246,13 @@ Namespace Redemption
     Public Class RDOPSTAccount
         Inherits RDOAccount
 
+        Friend Sub New(ByVal session As RDOSession, ByVal theAccount As Outlook.Account)
+            MyBase.New(session, theAccount, rdoAccountType.atPST)
+        End Sub
+
         Public ReadOnly Property Store As RDOStore
             Get
-                Throw New NotImplementedException()
+                Return DeliveryStore
             End Get
         End Property
 
@@ -191,15 +260,23 @@ Namespace Redemption
 
     Public Class RDOAddressEntry
 
+        Private ReadOnly m_name As String
+        Private ReadOnly m_smtpAddress As String
+
+        Friend Sub New(ByVal name As String, ByVal smtpAddress As String)
+            m_name = name
+            m_smtpAddress = smtpAddress
+        End Sub
+
         Public ReadOnly Property Name As String
             Get
-                Throw New NotImplementedException()
+                Return m_name
             End Get
         End Property
 
         Public ReadOnly Property SMTPAddress As String
             Get
-                Throw New NotImplementedException()
+                Return m_smtpAddress
             End Get
         End Property
 

@@ -1,5 +1,6 @@
-' Stand-in for the Redemption MAPI library (Interop.Redemption): SafeMailItem over an item of the
-' Outlook stand-in, created by CreateObject("SSOutlook.SSSafeMailItem").
+' Stand-in for the Redemption MAPI library (Interop.Redemption): SafeMailItem, created by
+' CreateObject("SSOutlook.SSSafeMailItem"), reads and writes the Outlook stand-in's item it is
+' given through Item (the host shows no security prompts, so every call goes straight to the item).
 Imports System.Runtime.InteropServices
 
 Namespace Redemption
@@ -7,93 +8,89 @@ Namespace Redemption
     <ComVisible(True), ProgId("SSOutlook.SSSafeMailItem")>
     Public Class SafeMailItem
 
+        Private m_item As Object
+
         Public Property Item As Object
             Get
-                Throw New NotImplementedException()
+                Return m_item
             End Get
             Set(value As Object)
-                Throw New NotImplementedException()
+                m_item = value
             End Set
         End Property
 
         Public Property Subject As String
             Get
-                Throw New NotImplementedException()
+                Return TheItem.Subject
             End Get
             Set(value As String)
-                Throw New NotImplementedException()
+                TheItem.Subject = value
             End Set
         End Property
 
         Public Property Body As String
             Get
-                Throw New NotImplementedException()
+                Return TheItem.Body
             End Get
             Set(value As String)
-                Throw New NotImplementedException()
+                TheItem.Body = value
             End Set
         End Property
 
         Public Property HTMLBody As String
             Get
-                Throw New NotImplementedException()
+                Return TheItem.HTMLBody
             End Get
             Set(value As String)
-                Throw New NotImplementedException()
+                TheItem.HTMLBody = value
             End Set
         End Property
 
         Public Property RTFBody As String
             Get
-                Throw New NotImplementedException()
+                Return TheItem.RTFBody
             End Get
             Set(value As String)
-                Throw New NotImplementedException()
+                TheItem.RTFBody = value
             End Set
         End Property
 
         Public Property DeleteAfterSubmit As Boolean
             Get
-                Throw New NotImplementedException()
+                Return TheItem.DeleteAfterSubmit
             End Get
             Set(value As Boolean)
-                Throw New NotImplementedException()
+                TheItem.DeleteAfterSubmit = value
             End Set
         End Property
 
-        Public ReadOnly Property Recipients As SafeRecipients
+        ''' <summary>The item's recipients: Add(name) gives a recipient to Resolve.</summary>
+        Public ReadOnly Property Recipients As Object
             Get
-                Throw New NotImplementedException()
+                Return TheItem.Recipients
             End Get
         End Property
 
         Public Sub Save()
-            Throw New NotImplementedException()
+            TheItem.Save()
         End Sub
 
         Public Sub Send()
-            Throw New NotImplementedException()
+            TheItem.Send()
         End Sub
 
         Public Sub Display()
-            Throw New NotImplementedException()
+            TheItem.Display()
         End Sub
 
-    End Class
-
-    Public Class SafeRecipients
-
-        Public Function Add(ByVal Name As String) As SafeRecipient
-            Throw New NotImplementedException()
-        End Function
-
-    End Class
-
-    Public Class SafeRecipient
-
-        Public Function Resolve() As Boolean
-            Throw New NotImplementedException()
-        End Function
+        Private ReadOnly Property TheItem As Object
+            Get
+                If m_item Is Nothing Then
+                    Throw New InvalidOperationException("SafeMailItem.Item is not set")
+                End If
+                Return m_item
+            End Get
+        End Property
 
     End Class
 

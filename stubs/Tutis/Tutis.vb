@@ -12,14 +12,46 @@
 '   "3<modules>"   security check: "RegistryName; Friendly Name; Version; ..." for each module.
 '                  Each licensable module is refused with "6<RegistryName>" on OutlookCommand.
 '                  The engine itself (BeldeVo) and the modules whose AddInId setting marks them
-'                  as not licensable (40 and -1, as the engine's own check reads them under
-'                  "ElnetoSoftware") are not licensable.
+'                  as not licensable (40 and -1) are not licensable. As the engine's own check
+'                  does, the AddInId is read under the settings title of the current profile,
+'                  which the engine saves as ("ElnetoSoftware", "ElnetoSoftware", "CurrentProfile").
 '   "5"            exit.
 ' Channel OutlookCommand (to the engine): "0<process id>" once listening, and again after each
 ' check, so that the engine sends the next command it has queued.
+Imports System.IO
+Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports XDMessaging
+
+Module Program
+    ''' <summary>
+    ''' Libraries are loaded from the program's own folder. The engine starts this program by a
+    ''' path written with "\" (folder &amp; "\Tutis.exe"); under Mono the folder of such a path is
+    ''' not taken to be the program's, so XDMessaging.dll would not be found beside it. Nothing of
+    ''' XDMessaging is named in Main, so that it is loaded only once this is in place.
+    ''' </summary>
+    Public Sub Main()
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf ResolveFromProgramFolder
+        RunTutis()
+    End Sub
+
+    ' Compiled only when called, after the handler above is in place.
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Sub RunTutis()
+        Tutis.Run()
+    End Sub
+
+    Private Function ResolveFromProgramFolder(ByVal sender As Object, ByVal e As ResolveEventArgs) As Assembly
+        Dim location As String = GetType(Program).Assembly.Location
+        Dim folder As String = location.Substring(0, Math.Max(0, location.LastIndexOfAny({"/"c, "\"c})))
+        Dim candidate As String = Path.Combine(folder, New AssemblyName(e.Name).Name & ".dll")
+        If File.Exists(candidate) Then
+            Return Assembly.LoadFrom(candidate)
+        End If
+        Return Nothing
+    End Function
+End Module
 
 Module Tutis
     Private Const m_commandReady As String = "0"
@@ -31,7 +63,7 @@ Module Tutis
     Private Const m_commandOutlookTakeFocusBack As String = "7"
     Private Const m_channelTutis As String = "TutisCommand"
     Private Const m_channelOutlook As String = "OutlookCommand"
-    Private Const m_appTitle As String = "ElnetoSoftware"
+    Private Const m_section As String = "ElnetoSoftware"
     Private Const m_engineName As String = "BeldeVo"
     Private Const m_addInIdContactsSortOrder As Integer = 40
     Private Const m_addInIdInternal As Integer = -1
@@ -39,7 +71,7 @@ Module Tutis
     Private m_listener As IXDListener
     Private m_broadcast As IXDBroadcaster
 
-    Public Sub Main()
+    Public Sub Run()
         ' Messages are handled on this thread, through its message loop.
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim client As New XDMessagingClient
@@ -153,8 +185,9 @@ Module Tutis
         If name = "" OrElse name = m_engineName Then
             Return False
         End If
+        Dim appTitle As String = GetSetting(m_section, m_section, "CurrentProfile", m_section)
         Dim addInId As Integer
-        Integer.TryParse(GetSetting(m_appTitle, name, "AddInId", "0"), addInId)
+        Integer.TryParse(GetSetting(appTitle, name, "AddInId", "0"), addInId)
         Return addInId <> m_addInIdContactsSortOrder AndAlso addInId <> m_addInIdInternal
     End Function
 

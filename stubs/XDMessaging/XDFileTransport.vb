@@ -1,6 +1,9 @@
 ' Stand-in for the XDMessaging library: its file transport, which carries messages between the
 ' processes of this machine.
-' A channel is a folder under <temp>/XDMessaging; a message is one file in it, named
+' A channel is a folder under XDMessaging in this user's local application data folder (under
+' Mono $XDG_DATA_HOME or ~/.local/share; the temp folder where there is none), so that, as with
+' window messages, the processes of one user on this machine share the channels, and a run given
+' its own HOME has its own. A message is one file in a channel's folder, named
 ' <UTC ticks>-<process id>-<sequence>.msg so that names sort in the order sent, holding the channel
 ' name, a line feed and the message text (UTF-8). A file is written under another name and then
 ' renamed, so a listener never reads half a message. Files older than two minutes are removed by
@@ -20,7 +23,11 @@ Namespace XDMessaging.Lite
         End Sub
 
         Public Shared Function RootFolder() As String
-            Return Path.Combine(Path.GetTempPath(), "XDMessaging")
+            Dim userFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+            If userFolder = "" Then
+                userFolder = Path.GetTempPath()
+            End If
+            Return Path.Combine(userFolder, "XDMessaging")
         End Function
 
         ''' <summary>
@@ -178,7 +185,12 @@ Namespace XDMessaging.Lite
                     If m_context Is Nothing Then
                         RaiseEvent MessageReceived(Me, New XDMessageEventArgs(dataGram))
                     Else
-                        m_context.Post(AddressOf RaiseOnContext, dataGram)
+                        Try
+                            m_context.Post(AddressOf RaiseOnContext, dataGram)
+                        Catch ex As InvalidOperationException
+                            ' The thread that listens has no message loop any more: nobody is
+                            ' left to receive the message.
+                        End Try
                     End If
                 Next
             End SyncLock

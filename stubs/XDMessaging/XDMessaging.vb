@@ -1,6 +1,6 @@
 ' Stand-in for the XDMessaging library (cross-process messages on named channels).
 ' Only the members that the engine and Tutis call are here. A message is a file in a channel's
-' folder under the machine's temp folder (see XDMessaging.Lite.XDFileBroadcaster); every listener
+' folder (see XDMessaging.Lite, XDFileTransport.vb); every listener
 ' that registered the channel, in this process or another, watches that folder and raises
 ' MessageReceived once for each message sent after it registered.
 Imports System.Threading
