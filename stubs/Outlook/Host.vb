@@ -48,7 +48,13 @@ Friend Class HostSession
     Private m_marshal As Forms.Control
     Private m_reminderTimer As Forms.Timer
     Private ReadOnly m_waitTimer As New Forms.Timer()
-    Private m_busy As Boolean
+    Private ReadOnly m_retryTimer As New Forms.Timer()
+    ''' <summary>The modal dialogs open when the running command began; -1 when no command runs.</summary>
+    Private m_dialogsAtCommand As Integer = -1
+    ''' <summary>The program's own (WinForms) windows that are shown, in the order they came on top.</summary>
+    Private ReadOnly m_forms As New List(Of Forms.Form)
+    Private m_lastOutlookWindow As Object
+    Private m_outlookOnTop As Boolean = True
     Private m_quitting As Boolean
     Private m_exitCode As Integer
 
@@ -118,6 +124,8 @@ Friend Class HostSession
         AddHandler m_reminderTimer.Tick, AddressOf RaiseDueReminders
         m_reminderTimer.Start()
         AddHandler m_waitTimer.Tick, AddressOf WaitOver
+        m_retryTimer.Interval = 50
+        AddHandler m_retryTimer.Tick, AddressOf WaitOver
         Console.WriteLine("Outlook started with " & String.Join(", ", m_progIds))
         Dim reader As New Thread(AddressOf ReadCommands)
         reader.IsBackground = True
@@ -273,20 +281,23 @@ Friend Class HostSession
 
     ''' <summary>
     ''' Runs the next queued command, then lets the message loop (WinForms, timers) run before the
-    ''' one after. A command that pumps messages (DoEvents) does not start the next one; a modal
-    ''' dialog's loop does, so that the session can go on while it is open. wait N holds the queue
-    ''' for N milliseconds.
+    ''' one after. A command that pumps messages (DoEvents) does not start the next one; the loop
+    ''' of a modal dialog that it opened does, so that the session goes on inside the dialog.
+    ''' wait N holds the queue for N milliseconds.
     ''' </summary>
     Private Sub Pump()
         If m_quitting OrElse m_waitTimer.Enabled Then Return
-        If m_busy AndAlso Not ModalDialogOpen() Then Return
-        Dim wasBusy = m_busy
-        m_busy = True
+        If m_dialogsAtCommand >= 0 AndAlso ModalDialogs() <= m_dialogsAtCommand Then
+            If Not m_commands.IsEmpty Then m_retryTimer.Start()
+            Return
+        End If
+        Dim outerDialogs = m_dialogsAtCommand
+        m_dialogsAtCommand = ModalDialogs()
         Try
             Dim line As String = Nothing
             If m_commands.TryDequeue(line) Then RunCommand(line)
         Finally
-            m_busy = wasBusy
+            m_dialogsAtCommand = outerDialogs
         End Try
         If Not m_commands.IsEmpty Then m_marshal.BeginInvoke(New Forms.MethodInvoker(AddressOf Pump))
     End Sub
@@ -298,15 +309,12 @@ Friend Class HostSession
     End Sub
 
     Private Sub WaitOver(sender As Object, e As EventArgs)
-        m_waitTimer.Stop()
+        CType(sender, Forms.Timer).Stop()
         Pump()
     End Sub
 
-    Private Shared Function ModalDialogOpen() As Boolean
-        For Each form As Forms.Form In Forms.Application.OpenForms
-            If form.Modal Then Return True
-        Next
-        Return False
+    Private Shared Function ModalDialogs() As Integer
+        Return Forms.Application.OpenForms.Cast(Of Forms.Form)().Count(Function(form) form.Modal AndAlso form.Visible)
     End Function
 
     Private Sub RunCommand(line As String)
@@ -322,6 +330,7 @@ Friend Class HostSession
                 Case "open" : OpenItem(rest)
                 Case "set" : SetField(rest)
                 Case "click" : Click(rest)
+                Case "press" : Press(rest)
                 Case "send" : SendItem()
                 Case "close" : CloseItem(rest)
                 Case "deliver" : Deliver(rest)
@@ -329,7 +338,7 @@ Friend Class HostSession
                 Case "show" : Show(rest)
                 Case "wait" : Wait(rest)
                 Case "quit" : Shutdown()
-                Case Else : Console.WriteLine("! unknown command " & verb & " (new, open, set, click, send, close, deliver, folder, show, wait, quit)")
+                Case Else : Console.WriteLine("! unknown command " & verb & " (new, open, set, click, press, send, close, deliver, folder, show, wait, quit)")
             End Select
         Catch ex As Exception
             Console.WriteLine("! " & Describe(ex))
@@ -370,10 +379,12 @@ Friend Class HostSession
         Return inspector.CurrentItem
     End Function
 
-    ''' <summary>set FIELD VALUE on the open item; \n in the value is a line break.</summary>
+    ''' <summary>set FIELD VALUE on the open item, or set NAME VALUE on the active program window; \n in the value is a line break.</summary>
     Private Sub SetField(text As String)
-        Dim item = OpenItemOrFail()
         Dim words = text.Split(New Char() {" "c}, 2)
+        Dim form = ActiveForm()
+        If form IsNot Nothing AndAlso SetControl(form, words(0), If(words.Length > 1, words(1), "")) Then Return
+        Dim item = OpenItemOrFail()
         Dim field = words(0).ToLowerInvariant()
         Dim value = If(words.Length > 1, words(1), "").Replace("\n", vbCrLf)
         Select Case field
@@ -398,8 +409,29 @@ Friend Class HostSession
         Console.WriteLine(words(0) & " set")
     End Sub
 
-    ''' <summary>click LABEL: a ribbon control (by id or label) or a CommandBar control (by caption or tooltip) of the active window.</summary>
+    ''' <summary>
+    ''' click NAME: a control of the active program window, else a ribbon control (by id or label)
+    ''' or a CommandBar control (by caption or tooltip) of the active Outlook window, else a control
+    ''' of another program window that no modal dialog blocks (that window comes on top).
+    ''' </summary>
     Private Sub Click(name As String)
+        Dim form = ActiveForm()
+        If form IsNot Nothing AndAlso ClickControl(form, name) Then Return
+        If form Is Nothing OrElse Not form.Modal Then
+            If ClickOutlook(name) Then Return
+            For i As Integer = m_forms.Count - 1 To 0 Step -1
+                form = m_forms(i)
+                If ClickControl(form, name) Then
+                    If m_forms.Remove(form) Then m_forms.Add(form)
+                    m_outlookOnTop = False
+                    Return
+                End If
+            Next
+        End If
+        Throw New ArgumentException("no control " & name & " in " & If(form IsNot Nothing, form.Text, CStr(CallByName(m_app.ActiveWindow(), "Caption", CallType.Get))))
+    End Sub
+
+    Private Function ClickOutlook(name As String) As Boolean
         Dim window = m_app.ActiveWindow()
         For Each control In RibbonControls(window)
             Dim element = control.Value
@@ -418,7 +450,7 @@ Friend Class HostSession
                     CallByName(m_addIns(control.Key), onAction, CallType.Method, ribbonControl)
             End Select
             Console.WriteLine("clicked ribbon " & ribbonControl.Id)
-            Return
+            Return True
         Next
         Dim bars As CommandBars = CallByName(window, "CommandBars", CallType.Get)
         For i As Integer = 1 To bars.Count
@@ -427,11 +459,11 @@ Friend Class HostSession
                 If Not found.Visible OrElse Not found.Enabled Then Throw New InvalidOperationException(name & " is hidden or disabled")
                 found.Execute()
                 Console.WriteLine("clicked " & bars.Item(i).Name & " " & found.Caption & " (" & found.Id & ")")
-                Return
+                Return True
             End If
         Next
-        Throw New ArgumentException("no control " & name & " in " & CStr(CallByName(window, "Caption", CallType.Get)))
-    End Sub
+        Return False
+    End Function
 
     Private Shared Function FindBarControl(bar As CommandBar, name As String) As CommandBarControl
         For i As Integer = 1 To bar.Controls.Count
@@ -458,8 +490,14 @@ Friend Class HostSession
         If mail.Sent Then Console.WriteLine("sent to " & mail.To) Else Console.WriteLine("send cancelled")
     End Sub
 
-    ''' <summary>close [save|discard]: closes the active inspector (discarding unless save is asked).</summary>
+    ''' <summary>close [save|discard]: closes the active program window, else the active inspector (discarding unless save is asked).</summary>
     Private Sub CloseItem(mode As String)
+        Dim form = ActiveForm()
+        If form IsNot Nothing Then
+            form.Close()
+            Console.WriteLine("closed " & form.Text)
+            Return
+        End If
         Dim inspector = m_app.ActiveInspector()
         If inspector Is Nothing Then Throw New InvalidOperationException("no item is open")
         inspector.Close(If(String.Equals(mode, "save", StringComparison.OrdinalIgnoreCase), Outlook.OlInspectorClose.olSave, Outlook.OlInspectorClose.olDiscard))
@@ -529,6 +567,11 @@ Friend Class HostSession
             ShowFolder(FindFolder(text, rest))
             Return
         End If
+        Dim form = ActiveForm()
+        If form IsNot Nothing Then
+            ShowForm(form)
+            Return
+        End If
         Dim window = m_app.ActiveWindow()
         Console.WriteLine("window: " & CStr(CallByName(window, "Caption", CallType.Get)))
         Dim inspector = TryCast(window, Outlook._Inspector)
@@ -580,6 +623,192 @@ Friend Class HostSession
             Case Else : Console.WriteLine("text: " & item.Body)
         End Select
     End Sub
+
+#End Region
+
+#Region "The program's windows"
+
+    ''' <summary>
+    ''' The program's own window that is active, or Nothing when an Outlook window is: the last
+    ''' modal dialog open, else the window shown last (or last clicked by name), unless an Outlook
+    ''' window was activated after it.
+    ''' </summary>
+    Private Function ActiveForm() As Forms.Form
+        Dim window = m_app.ActiveWindow()
+        If window IsNot m_lastOutlookWindow Then
+            m_lastOutlookWindow = window
+            m_outlookOnTop = True
+        End If
+        m_forms.RemoveAll(Function(form) form.IsDisposed OrElse Not form.Visible)
+        For Each form As Forms.Form In Forms.Application.OpenForms
+            If form.Visible AndAlso Not m_forms.Contains(form) Then
+                m_forms.Add(form)
+                m_outlookOnTop = False
+            End If
+        Next
+        Dim dialog = m_forms.LastOrDefault(Function(form) form.Modal)
+        If dialog IsNot Nothing Then Return dialog
+        If m_outlookOnTop Then Return Nothing
+        Return m_forms.LastOrDefault()
+    End Function
+
+    ''' <summary>The form's controls that can be seen (and the pages of its tabs), children after their parent.</summary>
+    Private Shared Iterator Function AllControls(parent As Forms.Control) As IEnumerable(Of Forms.Control)
+        For Each control As Forms.Control In parent.Controls
+            If Not control.Visible AndAlso Not TypeOf control Is Forms.TabPage Then Continue For
+            Yield control
+            If Not control.Visible OrElse TypeOf control Is Forms.DataGridView OrElse TypeOf control Is Forms.UpDownBase Then Continue For
+            For Each child In AllControls(control)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Clicks a control of the form: by name, or a button, check box or tab by its text, or a
+    ''' grid row by the text of one of its cells ("ROW > COLUMN" clicks the row's cell in that
+    ''' column). The grid's current cell moves there first, as under the mouse.
+    ''' </summary>
+    Private Shared Function ClickControl(form As Forms.Form, name As String) As Boolean
+        Dim parts = name.Split(New String() {" > "}, 2, StringSplitOptions.None)
+        For Each control In AllControls(form)
+            Dim grid = TryCast(control, Forms.DataGridView)
+            If grid IsNot Nothing Then
+                For Each row As Forms.DataGridViewRow In grid.Rows
+                    Dim cell = row.Cells.Cast(Of Forms.DataGridViewCell)().FirstOrDefault(Function(c) c.Visible AndAlso SameName(TryCast(c.Value, String), parts(0)))
+                    If cell Is Nothing Then Continue For
+                    If parts.Length = 2 Then cell = row.Cells.Cast(Of Forms.DataGridViewCell)().First(Function(c) SameName(c.OwningColumn.HeaderText, parts(1)) OrElse SameName(c.OwningColumn.Name, parts(1)))
+                    If Not grid.Enabled Then Throw New InvalidOperationException(grid.Name & " is disabled")
+                    grid.CurrentCell = cell
+                    RaiseClick(grid)
+                    Console.WriteLine("clicked " & grid.Name & " row " & (row.Index + 1) & " " & cell.OwningColumn.HeaderText)
+                    Return True
+                Next
+            End If
+            If parts.Length = 2 OrElse Not (SameName(control.Name, name) OrElse ((TypeOf control Is Forms.ButtonBase OrElse TypeOf control Is Forms.TabPage) AndAlso SameName(control.Text, name))) Then Continue For
+            Dim page = TryCast(control, Forms.TabPage)
+            If page IsNot Nothing Then
+                CType(page.Parent, Forms.TabControl).SelectedTab = page
+            Else
+                If Not control.Enabled Then Throw New InvalidOperationException(name & " is disabled")
+                RaiseClick(control)
+            End If
+            Console.WriteLine("clicked " & If(control.Name <> "", control.Name, control.Text))
+            Return True
+        Next
+        Return False
+    End Function
+
+    ''' <summary>A click as the mouse gives it: the control's OnClick (a check box turns, a button raises Click).</summary>
+    Private Shared Sub RaiseClick(control As Forms.Control)
+        GetType(Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, New Object() {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>set NAME VALUE: a text box's text, or the list item with that text.</summary>
+    Private Shared Function SetControl(form As Forms.Form, name As String, value As String) As Boolean
+        Dim control = AllControls(form).FirstOrDefault(Function(c) SameName(c.Name, name))
+        If control Is Nothing Then Return False
+        If Not control.Enabled Then Throw New InvalidOperationException(name & " is disabled")
+        Dim list = TryCast(control, Forms.ListControl)
+        If list IsNot Nothing Then
+            Dim index = If(TypeOf list Is Forms.ComboBox, CType(list, Forms.ComboBox).FindStringExact(value), CType(list, Forms.ListBox).FindStringExact(value))
+            If index < 0 AndAlso (TypeOf list Is Forms.ListBox OrElse CType(list, Forms.ComboBox).DropDownStyle = Forms.ComboBoxStyle.DropDownList) Then Throw New ArgumentException("no item " & value & " in " & name)
+            If index >= 0 Then list.SelectedIndex = index Else list.Text = value
+        Else
+            control.Text = value.Replace("\n", vbCrLf)
+        End If
+        Console.WriteLine(name & " set")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' press KEYS: a key stroke such as Ctrl+Alt+Q or F5 in the active program window. Its key
+    ''' messages (modifiers down, the key down and up, modifiers up) go to the focused control
+    ''' through the program's message filters, as the message loop hands them on; a message that
+    ''' no filter takes is preprocessed by the control (dialog keys such as Escape).
+    ''' </summary>
+    Private Sub Press(keys As String)
+        Dim form = ActiveForm()
+        If form Is Nothing Then Throw New InvalidOperationException("no window of the program is active")
+        Dim target As Forms.Control = If(form.ActiveControl, form)
+        Dim names = keys.Split("+"c)
+        Dim strokes As New List(Of Forms.Keys)
+        For i As Integer = 0 To names.Length - 2
+            Select Case names(i).Trim().ToLowerInvariant()
+                Case "ctrl", "control" : strokes.Add(Forms.Keys.ControlKey)
+                Case "alt" : strokes.Add(Forms.Keys.Menu)
+                Case "shift" : strokes.Add(Forms.Keys.ShiftKey)
+                Case Else : Throw New ArgumentException("unknown modifier " & names(i))
+            End Select
+        Next
+        strokes.Add(CType([Enum].Parse(GetType(Forms.Keys), names(names.Length - 1).Trim(), True), Forms.Keys))
+        Dim alt = strokes.Contains(Forms.Keys.Menu)
+        Dim taken As Boolean = False
+        For Each stroke In strokes
+            taken = taken Or SendKey(target, stroke, If(alt, &H104, &H100), 1)
+        Next
+        For i As Integer = strokes.Count - 1 To 0 Step -1
+            SendKey(target, strokes(i), If(alt AndAlso strokes(i) <> Forms.Keys.Menu, &H105, &H101), &HC0000001L)
+        Next
+        Console.WriteLine("pressed " & keys & " in " & form.Text & If(taken, " (taken by a message filter)", ""))
+    End Sub
+
+    Private Shared Function SendKey(target As Forms.Control, key As Forms.Keys, message As Integer, lParam As Long) As Boolean
+        Dim m = Forms.Message.Create(target.Handle, message, New IntPtr(CInt(key)), New IntPtr(lParam))
+        If Forms.Application.FilterMessage(m) Then Return True
+        If message = &H100 Then target.PreProcessMessage(m)
+        Return False
+    End Function
+
+    ''' <summary>show, when a program window is active: its caption and its controls with their state.</summary>
+    Private Shared Sub ShowForm(form As Forms.Form)
+        Console.WriteLine("form: " & form.Text & " (" & form.Name & If(form.Modal, ", modal", "") & ")")
+        ' A message box draws its message; Mono's keeps it in this field.
+        Dim message = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If message IsNot Nothing Then Console.WriteLine("  message: " & Quoted(CStr(message.GetValue(form))))
+        For Each control In AllControls(form)
+            Dim line = ControlLine(control)
+            If line IsNot Nothing Then Console.WriteLine("  " & line & If(control.Enabled, "", " (disabled)"))
+        Next
+    End Sub
+
+    Private Shared Function Quoted(text As String) As String
+        Return """" & If(text, "").Replace(vbCrLf, "\n").Replace(vbLf, "\n") & """"
+    End Function
+
+    Private Shared Function ControlLine(control As Forms.Control) As String
+        Dim name = control.Name & " " & Quoted(control.Text)
+        Select Case True
+            Case TypeOf control Is Forms.CheckBox : Return "check " & name & If(CType(control, Forms.CheckBox).Checked, " checked", "")
+            Case TypeOf control Is Forms.RadioButton : Return "option " & name & If(CType(control, Forms.RadioButton).Checked, " checked", "")
+            Case TypeOf control Is Forms.ButtonBase : Return "button " & name
+            Case TypeOf control Is Forms.TextBoxBase, TypeOf control Is Forms.UpDownBase : Return "text " & name
+            Case TypeOf control Is Forms.Label : Return If(control.Text = "", Nothing, "label " & name)
+            Case TypeOf control Is Forms.ComboBox
+                Dim items = CType(control, Forms.ComboBox).Items.Cast(Of Object)().Select(Function(item) CType(control, Forms.ComboBox).GetItemText(item))
+                Return "list " & name & " items: " & String.Join(" | ", items)
+            Case TypeOf control Is Forms.ListBox
+                Dim box = CType(control, Forms.ListBox)
+                Return "list " & control.Name & " " & Quoted(box.Text) & " items: " & String.Join(" | ", box.Items.Cast(Of Object)().Select(Function(item) box.GetItemText(item)))
+            Case TypeOf control Is Forms.TabControl
+                Dim tabs = CType(control, Forms.TabControl)
+                Return "tabs " & control.Name & ": " & String.Join(", ", tabs.TabPages.Cast(Of Forms.TabPage)().Select(Function(page) If(page Is tabs.SelectedTab, "[" & page.Text & "]", page.Text)))
+            Case TypeOf control Is Forms.DataGridView
+                Dim grid = CType(control, Forms.DataGridView)
+                Dim columns = grid.Columns.Cast(Of Forms.DataGridViewColumn)().Where(Function(c) c.Visible AndAlso Not TypeOf c Is Forms.DataGridViewImageColumn).ToList()
+                Dim lines As New List(Of String) From {"grid " & control.Name & ": " & String.Join(" | ", columns.Select(Function(c) c.HeaderText))}
+                For Each row As Forms.DataGridViewRow In grid.Rows
+                    lines.Add("    " & If(row.Selected, "*", " ") & (row.Index + 1) & ". " & String.Join(" | ", columns.Select(Function(c) CellText(row.Cells(c.Index).Value))))
+                Next
+                Return String.Join(vbCrLf, lines)
+        End Select
+        Return Nothing
+    End Function
+
+    Private Shared Function CellText(value As Object) As String
+        If TypeOf value Is Boolean Then Return If(CBool(value), "[x]", "[ ]")
+        Return Convert.ToString(value)
+    End Function
 
 #End Region
 
