@@ -9,6 +9,9 @@ Imports System.IO
 Public Class HostRun
     Public ReadOnly AddInFolder As String
     Public ReadOnly HomeFolder As String
+    ' A run still going after this many milliseconds is ended (a message box that nothing clicks
+    ' holds it).
+    Public TimeLimit As Integer = 120000
 
     Public Sub New(Optional withTutis As Boolean = False)
         Dim root As String = Path.Combine(Path.GetTempPath(), "beldevo-test-" & Guid.NewGuid().ToString("N"))
@@ -56,14 +59,14 @@ Public Class HostRun
         info.EnvironmentVariables("HOME") = HomeFolder
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         Using proc As Process = Process.Start(info)
+            Dim output = proc.StandardOutput.ReadToEndAsync()
             Dim errors = proc.StandardError.ReadToEndAsync()
             For Each command As String In commands
                 proc.StandardInput.WriteLine(command)
             Next
             proc.StandardInput.Close()
-            Dim output As String = proc.StandardOutput.ReadToEnd()
-            If Not proc.WaitForExit(120000) Then proc.Kill()
-            Return output & errors.Result
+            If Not proc.WaitForExit(TimeLimit) Then proc.Kill()
+            Return output.Result & errors.Result
         End Using
     End Function
 End Class

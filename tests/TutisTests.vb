@@ -1,0 +1,93 @@
+Imports System.Threading
+Imports System.Threading.Tasks
+Imports Xunit
+Imports XDMessaging
+Imports ElnetoShared
+
+' Jobs 14 and 15: Tutis.exe and its commands, and the licence checks, each of which refuses.
+Public Class TutisTests
+    <Fact>
+    Public Sub CommandsOnOutlookCommandFromAnotherProcessReachTheEngine()
+        Dim host As New HostRun()
+        Dim run As Task(Of String) = Task.Run(Function() host.Run("wait 8000", "show Sent Items", "quit"))
+        WaitForLog(host, "Check For Security")
+        SendToHost(host, "8RandomQuotes; hello", "9False; someone@example.com; From Tutis; Sent by Tutis", "7", "6RandomQuotes")
+        Dim output As String = run.Result
+        Dim log As String = host.Log
+        Assert.Contains("YSSendMessageToModule" & vbTab & "moduleRegistryName: RandomQuotes; Message: hello", log)
+        Assert.Contains("""From Tutis"" from user@example.com to someone@example.com", output)
+        Assert.Contains("TakeFocusBack" & vbTab & "Placing focus back on Outlook", log)
+        Assert.Contains("Successfully disabled module RandomQuotes", log)
+    End Sub
+
+    ' The start's checks through Tutis: its security check refuses the module, its update check
+    ' finds no update; at quit it is told to exit.
+    <Fact>
+    Public Sub StartChecksSecurityThenUpdatesThroughTutis()
+        Dim host As New HostRun(withTutis:=True)
+        host.SaveSetting("ElnetoSoftware", "LastUpdateCheck", "Never")
+        WaitUntilNoTutisRuns()
+        Dim output As String = host.Run("wait 5000", "quit")
+        Dim log As String = host.Log
+        Assert.Contains("StartTutis" & vbTab & "Tutis started normally", log)
+        Assert.Contains("Tutis: No licence for RandomQuotes", output)
+        Assert.Contains("Successfully disabled module RandomQuotes", log)
+        Assert.Matches("Tutis: No update found for: BeldeVo [0-9.]+, Random Quotes [0-9.]+", output)
+        Assert.Contains("Tutis: Exiting", output)
+    End Sub
+
+    ' A volume licence file that can't be read: the engine doesn't start. Its message box holds
+    ' the host, which the time limit ends.
+    <Fact>
+    Public Sub VolumeLicenceFileIsRefused()
+        Dim host As New HostRun()
+        System.IO.File.WriteAllText(Path.Combine(host.AddInFolder, "Company.licx"), "<licence/>")
+        host.TimeLimit = 20000
+        host.Run("quit")
+        Assert.Contains("Volume Licenses Expired", host.Log)
+        Assert.DoesNotContain("Loaded Random Quotes", host.Log)
+    End Sub
+
+    <Fact>
+    Public Sub InProcessCheckAtTheMainWindowsFirstShowRefuses()
+        Dim host As New HostRun()
+        host.Run("click Elneto Software Add-Ins", "wait 1000", "quit")
+        Dim log As String = host.Log
+        Assert.Contains("CheckSecurity" & vbTab & "Checking RandomQuotes", log)
+        Assert.Contains("Successfully disabled module RandomQuotes", log)
+    End Sub
+
+    ' Sends as another process of the host's user: the XDMessaging stand-in keeps its channels
+    ' under that user's local application data folder.
+    Private Shared Sub SendToHost(host As HostRun, ParamArray messages() As String)
+        Dim saved As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(host.HomeFolder, ".local", "share"))
+        Try
+            Dim broadcaster As IXDBroadcaster = New XDMessagingClient().Broadcasters.GetBroadcasterForMode(XDTransportMode.Compatibility)
+            For Each message As String In messages
+                broadcaster.SendToChannel("OutlookCommand", message)
+            Next
+        Finally
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", saved)
+        End Try
+    End Sub
+
+    Private Shared Sub WaitForLog(host As HostRun, text As String)
+        Dim deadline As Date = Now.AddMinutes(1)
+        Do Until Now > deadline
+            Try
+                If host.Log.Contains(text) Then Return
+            Catch ex As IOException
+            End Try
+            Thread.Sleep(200)
+        Loop
+    End Sub
+
+    ' The engine finds Tutis machine-wide: a Tutis of another run would stand in for this run's.
+    Private Shared Sub WaitUntilNoTutisRuns()
+        Dim deadline As Date = Now.AddMinutes(2)
+        Do While New CProcessList().IsProcessRunning("Tutis") AndAlso Now < deadline
+            Thread.Sleep(500)
+        Loop
+    End Sub
+End Class
