@@ -21,17 +21,20 @@ Public Class TutisTests
     End Sub
 
     ' The start's checks through Tutis: its security check refuses the module, its update check
-    ' finds no update; at quit it is told to exit.
+    ' finds no update; turned on again in the main window, the module is checked and refused
+    ' again; at quit Tutis is told to exit.
     <Fact>
     Public Sub StartChecksSecurityThenUpdatesThroughTutis()
         Dim host As New HostRun(withTutis:=True)
         host.SaveSetting("ElnetoSoftware", "LastUpdateCheck", "Never")
         WaitUntilNoTutisRuns()
-        Dim output As String = host.Run("wait 5000", "quit")
+        Dim output As String = host.Run("wait 5000", "click Elneto Software Add-Ins", "click Random Quotes > On/Off", "wait 3000", "quit")
         Dim log As String = host.Log
         Assert.Contains("StartTutis" & vbTab & "Tutis started normally", log)
         Assert.Contains("Tutis: No licence for RandomQuotes", output)
-        Assert.Contains("Successfully disabled module RandomQuotes", log)
+        Dim enabled As Integer = log.IndexOf("YSEnableModule" & vbTab & "Loaded Random Quotes")
+        Assert.InRange(log.IndexOf("Successfully disabled module RandomQuotes"), 0, enabled)
+        Assert.Contains("Successfully disabled module RandomQuotes", log.Substring(enabled))
         Assert.Matches("Tutis: No update found for: BeldeVo [0-9.]+, Random Quotes [0-9.]+", output)
         Assert.Contains("Tutis: Exiting", output)
     End Sub
