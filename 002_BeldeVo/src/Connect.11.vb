@@ -403,7 +403,7 @@ ErrHandler:
     Private Function IEngineAPI_YSOverrideExplorerButton(ByRef YSModule As Object, ByRef buttonId As Integer, ByRef newToolTipText As String, ByRef Explorer As Outlook.Explorer) As Integer Implements IEngineAPI.YSOverrideExplorerButton
         IEngineAPI_YSOverrideExplorerButton = -1
         On Error GoTo ErrHandler
-        Dim theModule As Object
+        Dim theModule As IModuleAPI
         Dim iLine As Integer = 2
         If TypeName(YSModule) <> "IModuleAPI" Then
             theModule = CType(YSModule, IModuleAPI)

@@ -147,7 +147,9 @@ ErrorHandler:
         ' duplicate checks and stored CFolder records use the same form.
         theFolderEntryId = EntryId
         'If we have a folder entry id, get the folder record
-        If eventSelector = EventSelectors.EventSelectorType.olFolderMappedEmailReceived Then
+        If eventSelector = EventSelectors.EventSelectorType.olFolderMappedEmailReceived Or _
+           eventSelector = EventSelectors.EventSelectorType.olFolderContactReceived Or _
+           eventSelector = EventSelectors.EventSelectorType.olFolderCalendarItemReceived Then
 
             theOutlookFolder = YSGetFolder(EntryId, StoreId)
             If theOutlookFolder IsNot Nothing Then theFolderEntryId = theOutlookFolder.EntryID
@@ -475,12 +477,11 @@ ErrorHandler:
         UnsubscribeFromAllItemEvents = -1
         Dim i As Integer
         ' The loop runs backwards so RemoveAt cannot shift entries not yet visited. It removes
-        ' only the most recently added subscription of this module per call, and the mapped folder
-        ' list and the shared item slots keep their entries.
+        ' every subscription of this module, and the mapped folder list and the shared item slots
+        ' keep their entries.
         For i = m_listOfSubscribers.Count - 1 To 0 Step -1
             If m_listOfSubscribers.Item(i).Subscriber.RegistryName = theModuleName Then
                 m_listOfSubscribers.RemoveAt(i)
-                Exit For
             End If
         Next
 

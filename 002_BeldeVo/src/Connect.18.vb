@@ -415,8 +415,8 @@ CatchException:
                     Else
                         strLine = "Add-In: " & cmrTemp.ModuleInstance.FriendlyName & vbCrLf & "User: " & strUserTemp & vbCrLf & "Version: " & cmrTemp.ModuleInstance.Version & vbCrLf
                     End If
+                    strList = strList & strLine & vbCrLf
                 End If
-                strList = strList & strLine & vbCrLf
                 cmrTemp = Nothing
             Next i
         End If

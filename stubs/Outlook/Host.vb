@@ -422,7 +422,10 @@ Friend Class HostSession
         Next
         Dim bars As CommandBars = CallByName(window, "CommandBars", CallType.Get)
         For i As Integer = 1 To bars.Count
-            Dim found = FindBarControl(bars.Item(i), name)
+            ' "MENU > CONTROL" names a control inside a menu of the bars.
+            Dim parts = name.Split(New String() {" > "}, 2, StringSplitOptions.None)
+            Dim found = FindBarControl(bars.Item(i), parts(0))
+            If parts.Length = 2 Then found = If(TypeOf found Is CommandBarPopup, FindBarControl(CType(found, CommandBarPopup).CommandBar, parts(1)), Nothing)
             If found IsNot Nothing Then
                 If Not found.Visible OrElse Not found.Enabled Then Throw New InvalidOperationException(name & " is hidden or disabled")
                 found.Execute()
