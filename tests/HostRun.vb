@@ -31,6 +31,8 @@ Public Class HostRun
         info.RedirectStandardOutput = True
         info.RedirectStandardError = True
         info.EnvironmentVariables("HOME") = HomeFolder
+        ' Its own temp folder keeps other runs' channel messages (XDMessaging) out.
+        info.EnvironmentVariables("TMPDIR") = HomeFolder
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         Using proc As Process = Process.Start(info)
             Dim errors = proc.StandardError.ReadToEndAsync()

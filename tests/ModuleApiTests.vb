@@ -17,6 +17,7 @@ Public Class ModuleApiTests
         File.WriteAllText(Path.Combine(host.AddInFolder, "TestModule.txt"), script)
         Dim output As String = host.Run(commands)
         m_log = File.ReadAllText(Path.Combine(host.HomeFolder, ".config", "ElnetoSoftware", "ElnetoSoftwareLog.txt"))
+        File.WriteAllText("/tmp/issue5-lastlog.txt", m_log & output)
         Return output
     End Function
 
@@ -45,6 +46,55 @@ Public Class ModuleApiTests
         Assert.Equal(1, Logged("YSMenuAction", "menu 5"))
         Assert.Equal(2, Regex.Matches(output, "window: Inbox - Outlook").Count)
         Assert.Equal(1, Regex.Matches(output, "window: RE: Mail one - Message").Count)
+    End Sub
+
+    <Fact>
+    Public Sub ItemSendReminderAndFolderSwitchReachTheSubscriber()
+        ' Every subscription of the module is offered each event until one sets Cancel: the
+        ' module subscribes three times and cancels, so it gets each event once, and the host gets
+        ' Cancel back from ItemSend.
+        Dim output = RunWithModule(
+            "explorer subscribe olItemSend" & vbLf & "explorer subscribe ExpFolderSwitch" & vbLf &
+            "explorer subscribe olItemReminder" & vbLf & "explorer subscribe olItemSend" & vbLf &
+            "itemevent cancel" & vbLf,
+            "new mail", "set subject Hello", "set to someone@example.com", "send", "close",
+            "new mail", "set subject Remind me", "set reminder 0", "close save", "wait 1500",
+            "folder Sent Items", "quit")
+        Assert.Contains("send cancelled", output)
+        Assert.Equal(1, Logged("YSItemEvent", "olItemSend 'Hello'"))
+        Assert.Equal(1, Logged("YSItemEvent", "olItemReminder 'Remind me'"))
+        Assert.Equal(1, Logged("YSItemEvent", "ExpFolderSwitch 'Sent Items - Outlook'"))
+    End Sub
+
+    <Fact>
+    Public Sub MessagesGetTheirAnswers()
+        RunWithModule(
+            "explorer message engine|inCanRun" & vbLf & "explorer message engine|isInDemo" & vbLf &
+            "explorer message engine|SendWithHighImportance" & vbLf & "explorer message TestModule|ping" & vbLf &
+            "explorer message RandomQuotes|hello" & vbLf & "explorer message NoSuchModule|hi" & vbLf,
+            "quit")
+        Assert.Equal(1, Logged("message", "message engine|inCanRun -> yes"))
+        Assert.Equal(1, Logged("message", "message engine|isInDemo -> no"))
+        Assert.Equal(1, Logged("message", "message engine|SendWithHighImportance -> ok"))
+        Assert.Equal(1, Logged("message", "message TestModule|ping -> TestModule got ping"))
+        Assert.Equal(1, Logged("message", "message RandomQuotes|hello -> noerror"))
+        Assert.Equal(1, Logged("message", "message NoSuchModule|hi -> error"))
+    End Sub
+
+    <Fact>
+    Public Sub MailCallsWorkOnTheHostsFolders()
+        Dim output = RunWithModule(
+            "explorer addbuttonexplorer 1|Test Explorer Button" & vbLf & "button1 delete 6|mail ONE" & vbLf &
+            "button1 sendreceive" & vbLf & "button1 version RandomQuotes" & vbLf &
+            "button1 message engine|ExitOutlook" & vbLf,
+            "deliver Inbox Mail one", "deliver Inbox Other", "deliver Outbox Waiting", "show Inbox",
+            "click Test Explorer Button", "show Inbox", "show Sent Items")
+        Assert.Contains("Inbox: 1 item(s)", output)
+        Assert.Contains("""Other""", output)
+        Assert.Contains("""Waiting""", output.Substring(output.IndexOf("> show Sent Items")))
+        ' YSGetVersion with a name answers that module's block alone.
+        Assert.Equal(1, Logged("version", "version RandomQuotes -> Add-In: Random Quotes/User: (Not Registered)/Version: 1.0.0.0//"))
+        Assert.Contains("Outlook closed", output)
     End Sub
 
 End Class

@@ -8,7 +8,8 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 ''' A plug-in module for the tests: the caller of the engine's module API. TestModule.txt beside
 ''' the DLL says which engine calls it makes when each of its entry points is reached, one
 ''' "trigger call arg|arg" a line (triggers: startup, explorer, inspector, button, buttonN, menu,
-''' menuN, itemevent, message). Each entry point and each call's result goes to the engine's log.
+''' menuN, itemevent, itemevent&lt;selector&gt;, message). Each entry point and each call's result
+''' goes to the engine's log.
 ''' </summary>
 Public Class CTestModule
     Implements IModuleAPI
@@ -209,6 +210,7 @@ Public Class CTestModule
         Log("YSItemEvent", EventSelector.ToString & " '" & subject & "'")
         m_cancel = False
         Run("itemevent", Item, folderEntryId)
+        Run("itemevent" & EventSelector.ToString, Item, folderEntryId)
         Cancel = m_cancel
     End Function
 
