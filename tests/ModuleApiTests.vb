@@ -33,9 +33,9 @@ Public Class ModuleApiTests
             "explorer overridebuttonexplorer 7|Reply to A&ll" & vbLf &
             "explorer overridebuttonexplorer 5|&Reply" & vbLf &
             "inspector addbuttoninspector 3|Test Inspector Button" & vbLf &
-            "button5 cancel" & vbLf,
+            "button5 cancel" & vbLf & "menu5 removemenuexplorer &Reply" & vbLf,
             "deliver Inbox Mail one", "click Test Explorer Button", "click Reply", "show", "wait 300",
-            "click Reply to All", "show", "wait 300", "click Actions > Reply", "show", "close", "new mail",
+            "click Reply to All", "show", "wait 300", "click Actions > Reply", "show", "close", "click Actions > Reply", "close", "new mail",
             "wait 300", "click Test Inspector Button", "quit")
         Assert.Equal(1, Logged("YSButtonAction", "button 1"))
         Assert.Equal(1, Logged("YSButtonAction", "button 3"))

@@ -92,16 +92,31 @@ ErrHandler:
         YSUtil_MsgBox(sErrString, vbOKOnly, "ElnetoSoftware.ExplorerMenuClick")
     End Sub
 
-    ''' <summary>
-    ''' Returns 0 (the Integer default) without doing anything.
-    ''' </summary>
     Private Function IEngineAPI_YSRemoveMenuExplorer(ByRef YSModule As Object, Optional ByRef withToolTipText As String = "") As Integer Implements IEngineAPI.YSRemoveMenuExplorer
+        On Error GoTo ErrHandler
+        Return RemoveMenuExplorer(CType(YSModule, IModuleAPI).RegistryName, withToolTipText)
+ErrHandler:
+        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, vbOKOnly, "ElnetoSoftware.YSRemoveMenuExplorer")
     End Function
 
     ''' <summary>
-    ''' Returns 0 (the Integer default) without doing anything.
+    ''' Takes the module's entries off the explorer menu list, so their menus no longer reach it:
+    ''' with a tooltip only the last entry of the module, without one every entry. The built-in
+    ''' controls they override stay.
     ''' </summary>
     Private Function RemoveMenuExplorer(ByRef theModuleName As String, Optional ByRef withToolTipText As String = "") As Integer
+        RemoveMenuExplorer = -1
+        On Error GoTo ErrHandler
+        Dim iPos As Integer
+        For iPos = m_listOfExplorerMenus.Count - 1 To 0 Step -1
+            If CType(m_listOfExplorerMenus.Item(iPos), CUIElement).YSModuleAPI.RegistryName = theModuleName Then
+                m_listOfExplorerMenus.RemoveAt(iPos)
+                If withToolTipText <> "" Then Exit For
+            End If
+        Next
+        Return 0
+ErrHandler:
+        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, vbOKOnly, "ElnetoSoftware.RemoveMenuExplorer (" & theModuleName & ")")
     End Function
 
     Private Function IEngineAPI_YSAddButtonExplorer(ByRef YSModule As Object, ByRef buttonId As Integer, ByRef newFaceId As Integer, ByRef newToolTipText As String, ByRef newGroup As Boolean, ByRef Explorer As Outlook.Explorer, Optional ByRef ButtonFileName As String = "", Optional ByRef ButtonCaption As String = "") As Integer Implements IEngineAPI.YSAddButtonExplorer
