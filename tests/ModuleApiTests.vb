@@ -98,3 +98,38 @@ Public Class ModuleApiTests
     End Sub
 
 End Class
+
+' The rules under the module API that a run cannot reach alone.
+Public Class ModuleApiRuleTests
+    Public Class FakeItem
+        Public Property EntryId As String
+        Public Property Subject As String = "Fake"
+    End Class
+
+    ' ItemEvent passes on only an olItemAdd with an EntryID; it remembers that one to drop a
+    ' repeat of it.
+    <Fact>
+    Public Sub ItemEventDropsChangesRemovesAndAddsWithoutEntryId()
+        Dim engine As New Connect()
+        Dim lastEntryId = GetType(Connect).GetField("m_lastOlItemEntryId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        engine.ItemEvent(ElnetoInterfaceEngine.EventSelectors.EventSelectorType.olItemChange, New FakeItem With {.EntryId = "A"})
+        engine.ItemEvent(ElnetoInterfaceEngine.EventSelectors.EventSelectorType.olItemRemove, New FakeItem With {.EntryId = "A"})
+        engine.ItemEvent(ElnetoInterfaceEngine.EventSelectors.EventSelectorType.olItemAdd, New FakeItem With {.EntryId = ""})
+        Assert.Null(lastEntryId.GetValue(engine))
+        engine.ItemEvent(ElnetoInterfaceEngine.EventSelectors.EventSelectorType.olItemAdd, New FakeItem With {.EntryId = "A"})
+        Assert.Equal("A", lastEntryId.GetValue(engine))
+    End Sub
+
+    ' A control's tag is "type;SS:n": ExtractTagType answers the type (Nothing without ";SS"),
+    ' ExtractTagId the slot from the first "SS" on ("" without one).
+    <Theory>
+    <InlineData("Explorer Button;SS:12", "Explorer Button", "SS:12")>
+    <InlineData("SS:3", Nothing, "SS:3")>
+    <InlineData("Explorer Menu", Nothing, "")>
+    <InlineData("ss;SS:4", "ss", "SS:4")>
+    Public Sub TagsSplitIntoTypeAndSlot(tag As String, type As String, id As String)
+        Dim supplement = GetType(Connect).Assembly.GetType("BeldeVo.Supplement")
+        Assert.Equal(type, supplement.GetMethod("ExtractTagType").Invoke(Nothing, {tag}))
+        Assert.Equal(id, supplement.GetMethod("ExtractTagId").Invoke(Nothing, {tag}))
+    End Sub
+End Class
