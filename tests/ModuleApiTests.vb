@@ -16,8 +16,7 @@ Public Class ModuleApiTests
         Next
         File.WriteAllText(Path.Combine(host.AddInFolder, "TestModule.txt"), script)
         Dim output As String = host.Run(commands)
-        m_log = File.ReadAllText(Path.Combine(host.HomeFolder, ".config", "ElnetoSoftware", "ElnetoSoftwareLog.txt"))
-        File.WriteAllText("/tmp/issue5-lastlog.txt", m_log & output)
+        m_log = host.Log
         Return output
     End Function
 
