@@ -13,7 +13,7 @@ Namespace ElnetoInterfaceEngine
             olItemRemove = 3
             olItemSend = 4
             olItemReminder = 5
-            olFolderMappedEmailReceived = 6
+            olFolderMappedEmailReceived = olItemAdd
             olFolderContactReceived = 7
             olFolderCalendarItemReceived = 8
             ExpFolderSwitch = 9
