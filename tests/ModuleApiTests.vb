@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Xunit
 Imports BeldeVo
+Imports ElnetoInterfaceEngine.EventSelectors
 
 ' The engine's module API (IEngineAPI) with its caller, the test module (tests/TestModule), in a
 ' run of the host stand-in: TestModule.txt says which calls the module makes and when.
@@ -9,7 +10,10 @@ Public Class ModuleApiTests
     Private m_log As String
 
     Private Function RunWithModule(script As String, ParamArray commands() As String) As String
-        Dim host As New HostRun()
+        Return RunWithModule(New HostRun(), script, commands)
+    End Function
+
+    Private Function RunWithModule(host As HostRun, script As String, ParamArray commands() As String) As String
         Dim moduleFolder As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "TestModule", "bin"))
         For Each name As String In {"TestModule.dll", "RibbonTestModule.xml", "RibbonExplorerTestModule.xml"}
             File.Copy(Path.Combine(moduleFolder, name), Path.Combine(host.AddInFolder, name))
@@ -18,6 +22,11 @@ Public Class ModuleApiTests
         Dim output As String = host.Run(commands)
         m_log = host.Log
         Return output
+    End Function
+
+    ' The test module logs an event's selector by its value.
+    Private Shared Function Selector(value As EventSelectorType) As String
+        Return CInt(value).ToString()
     End Function
 
     ' How many log lines of the test module have this title and message.
@@ -55,45 +64,83 @@ Public Class ModuleApiTests
         Dim output = RunWithModule(
             "explorer subscribe olItemSend" & vbLf & "explorer subscribe ExpFolderSwitch" & vbLf &
             "explorer subscribe olItemReminder" & vbLf & "explorer subscribe olItemSend" & vbLf &
-            "itemevent cancel" & vbLf,
+            "itemevent cancel" & vbLf & "explorer addbuttonexplorer 1|Test Explorer Button" & vbLf &
+            "button1 unsubscribeall" & vbLf,
             "new mail", "set subject Hello", "set to someone@example.com", "send", "close",
             "new mail", "set subject Remind me", "set reminder 0", "close save", "wait 1500",
-            "folder Sent Items", "quit")
+            "folder Sent Items", "click Test Explorer Button", "folder Inbox", "quit")
         Assert.Contains("send cancelled", output)
-        Assert.Equal(1, Logged("YSItemEvent", "olItemSend 'Hello'"))
-        Assert.Equal(1, Logged("YSItemEvent", "olItemReminder 'Remind me'"))
-        Assert.Equal(1, Logged("YSItemEvent", "ExpFolderSwitch 'Sent Items - Outlook'"))
+        Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.olItemSend) & " 'Hello'"))
+        Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.olItemReminder) & " 'Remind me'"))
+        Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.ExpFolderSwitch) & " 'Sent Items - Outlook'"))
+        ' YSUnsubscribeFromAllItemEvents leaves the module none.
+        Assert.Equal(0, Logged("YSItemEvent", Selector(EventSelectorType.ExpFolderSwitch) & " 'Inbox - Outlook'"))
     End Sub
 
     <Fact>
     Public Sub MessagesGetTheirAnswers()
-        RunWithModule(
+        Dim output = RunWithModule(
             "explorer message engine|inCanRun" & vbLf & "explorer message engine|isInDemo" & vbLf &
             "explorer message engine|SendWithHighImportance" & vbLf & "explorer message TestModule|ping" & vbLf &
-            "explorer message RandomQuotes|hello" & vbLf & "explorer message NoSuchModule|hi" & vbLf,
-            "quit")
+            "explorer message RandomQuotes|hello" & vbLf & "explorer message NoSuchModule|hi" & vbLf &
+            "explorer message engine|ExitOutlook" & vbLf,
+            "wait 1000", "show")
         Assert.Equal(1, Logged("message", "message engine|inCanRun -> yes"))
         Assert.Equal(1, Logged("message", "message engine|isInDemo -> no"))
         Assert.Equal(1, Logged("message", "message engine|SendWithHighImportance -> ok"))
         Assert.Equal(1, Logged("message", "message TestModule|ping -> TestModule got ping"))
         Assert.Equal(1, Logged("message", "message RandomQuotes|hello -> noerror"))
         Assert.Equal(1, Logged("message", "message NoSuchModule|hi -> error"))
+        ' ExitOutlook quits the host before its next command.
+        Assert.DoesNotContain("> show", output)
     End Sub
 
     <Fact>
     Public Sub MailCallsWorkOnTheHostsFolders()
         Dim output = RunWithModule(
             "explorer addbuttonexplorer 1|Test Explorer Button" & vbLf & "button1 delete 6|mail ONE" & vbLf &
-            "button1 sendreceive" & vbLf & "button1 version RandomQuotes" & vbLf &
-            "button1 message engine|ExitOutlook" & vbLf,
+            "button1 message engine|SendWithHighImportance" & vbLf &
+            "button1 sendemail a@example.com;b@example.com|Hello from the module|Body text" & vbLf &
+            "button1 message engine|DeleteAfterSend" & vbLf & "button1 sendemail c@example.com|Gone|Body" & vbLf &
+            "button1 sendreceive" & vbLf & "button1 version RandomQuotes" & vbLf,
             "deliver Inbox Mail one", "deliver Inbox Other", "deliver Outbox Waiting", "show Inbox",
-            "click Test Explorer Button", "show Inbox", "show Sent Items")
+            "click Test Explorer Button", "show Inbox", "show Sent Items", "open Sent Items 2", "show")
         Assert.Contains("Inbox: 1 item(s)", output)
         Assert.Contains("""Other""", output)
-        Assert.Contains("""Waiting""", output.Substring(output.IndexOf("> show Sent Items")))
+        Dim sent As String = output.Substring(output.IndexOf("> show Sent Items"))
+        Assert.Contains("""Waiting""", sent)
+        ' YSSendEmail sends through the Outbox, with high importance or deleted after sending
+        ' when asked just before.
+        Assert.Contains("""Hello from the module"" from user@example.com to a@example.com; b@example.com", sent)
+        Assert.Contains("importance: olImportanceHigh", sent)
+        Assert.DoesNotContain("""Gone""", sent)
         ' YSGetVersion with a name answers that module's block alone.
         Assert.Equal(1, Logged("version", "version RandomQuotes -> Add-In: Random Quotes/User: (Not Registered)/Version: 1.0.0.0//"))
-        Assert.Contains("Outlook closed", output)
+    End Sub
+
+    <Fact>
+    Public Sub NewMailGoesThroughTheQueue()
+        ' The module subscribes the Inbox (mapped) and the Contacts folder, holds the queue with
+        ' Busy until its button says Ready, and moves each event on with Processing and Done.
+        Dim host As New HostRun()
+        host.SaveSetting("ElnetoSoftware", "SharedMailboxInterval", "1")
+        Dim output = RunWithModule(host,
+            "explorer subscribe olFolderMappedEmailReceived|Inbox" & vbLf &
+            "explorer subscribe olFolderContactReceived|Contacts" & vbLf &
+            "explorer addbuttonexplorer 1|Test Explorer Button" & vbLf &
+            "explorer message EngineQueue|TestModule;Status:Busy" & vbLf &
+            "button1 message EngineQueue|TestModule;Status:Ready" & vbLf &
+            "itemevent queue Processing" & vbLf & "itemevent queue Done|Sent" & vbLf,
+            "wait 1500", "deliver Inbox New one", "wait 3500", "click Test Explorer Button", "wait 2000",
+            "deliver Contacts New contact", "wait 3500", "quit")
+        Assert.Contains("Addin TestModule busy", m_log)
+        Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.olFolderMappedEmailReceived) & " 'New one'"))
+        Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.olFolderMappedEmailReceived) & " 'New contact'"))
+        Assert.True(m_log.IndexOf("Processing one item from queue") < m_log.IndexOf(Selector(EventSelectorType.olFolderMappedEmailReceived) & " 'New one'"))
+        ' The mapped folder's ItemAdd repeats the store's new-mail event, and the shared-mailbox
+        ' poll finds the mail again: both are dropped.
+        Assert.Contains("Duplicate event detected for 'New one'", m_log)
+        Assert.Contains("Email has not been Queued: ; Subject: 'New one'", m_log)
     End Sub
 
 End Class

@@ -8,7 +8,7 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 ''' A plug-in module for the tests: the caller of the engine's module API. TestModule.txt beside
 ''' the DLL says which engine calls it makes when each of its entry points is reached, one
 ''' "trigger call arg|arg" a line (triggers: startup, explorer, inspector, button, buttonN, menu,
-''' menuN, itemevent, itemevent&lt;selector&gt;, message). Each entry point and each call's result
+''' menuN, itemevent, itemeventN, message). Each entry point and each call's result
 ''' goes to the engine's log.
 ''' </summary>
 Public Class CTestModule
@@ -207,10 +207,10 @@ Public Class CTestModule
 
     Private Function YSItemEvent(ByRef EventSelector As EventSelectors.EventSelectorType, ByRef Item As Object, ByRef Cancel As Boolean, ByRef folderEntryId As String, ByRef folderStoreId As String) As Integer Implements IModuleAPI.YSItemEvent
         Dim subject As String = If(TypeOf Item Is Outlook.Explorer, Item.Caption, Item.Subject)
-        Log("YSItemEvent", EventSelector.ToString & " '" & subject & "'")
+        Log("YSItemEvent", CInt(EventSelector) & " '" & subject & "'")
         m_cancel = False
         Run("itemevent", Item, folderEntryId)
-        Run("itemevent" & EventSelector.ToString, Item, folderEntryId)
+        Run("itemevent" & CInt(EventSelector), Item, folderEntryId)
         Cancel = m_cancel
     End Function
 
