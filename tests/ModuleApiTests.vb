@@ -83,6 +83,7 @@ Public Class ModuleApiTests
             "explorer message engine|inCanRun" & vbLf & "explorer message engine|isInDemo" & vbLf &
             "explorer message engine|SendWithHighImportance" & vbLf & "explorer message TestModule|ping" & vbLf &
             "explorer message RandomQuotes|hello" & vbLf & "explorer message NoSuchModule|hi" & vbLf &
+            "explorer olapp" & vbLf & "explorer disable RandomQuotes" & vbLf & "explorer enable RandomQuotes" & vbLf &
             "explorer message engine|ExitOutlook" & vbLf,
             "wait 1000", "show")
         Assert.Equal(1, Logged("message", "message engine|inCanRun -> yes"))
@@ -91,6 +92,11 @@ Public Class ModuleApiTests
         Assert.Equal(1, Logged("message", "message TestModule|ping -> TestModule got ping"))
         Assert.Equal(1, Logged("message", "message RandomQuotes|hello -> noerror"))
         Assert.Equal(1, Logged("message", "message NoSuchModule|hi -> error"))
+        Assert.Equal(1, Logged("olapp", "olapp -> Inbox - Outlook"))
+        Assert.Equal(1, Logged("disable", "disable RandomQuotes -> 0"))
+        Assert.Contains("Successfully disabled module RandomQuotes", m_log)
+        Assert.Equal(1, Logged("enable", "enable RandomQuotes -> 0"))
+        Assert.Contains("YSEnableModule" & vbTab & "Loaded Random Quotes", m_log)
         ' ExitOutlook quits the host before its next command.
         Assert.DoesNotContain("> show", output)
     End Sub
@@ -126,13 +132,16 @@ Public Class ModuleApiTests
         host.SaveSetting("ElnetoSoftware", "SharedMailboxInterval", "1")
         Dim output = RunWithModule(host,
             "explorer subscribe olFolderMappedEmailReceived|Inbox" & vbLf &
-            "explorer subscribe olFolderContactReceived|Contacts" & vbLf &
+            "explorer savefolder TestApp|TestSection|0|Contacts" & vbLf &
+            "explorer subscribemultiple olFolderContactReceived|TestApp|TestSection" & vbLf &
+            "explorer getfolder Contacts" & vbLf &
             "explorer addbuttonexplorer 1|Test Explorer Button" & vbLf &
             "explorer message EngineQueue|TestModule;Status:Busy" & vbLf &
             "button1 message EngineQueue|TestModule;Status:Ready" & vbLf &
             "itemevent queue Processing" & vbLf & "itemevent queue Done|Sent" & vbLf,
             "wait 1500", "deliver Inbox New one", "wait 3500", "click Test Explorer Button", "wait 2000",
             "deliver Contacts New contact", "wait 3500", "quit")
+        Assert.Equal(1, Logged("getfolder", "getfolder Contacts -> \\user@example.com\Contacts"))
         Assert.Contains("Addin TestModule busy", m_log)
         Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.olFolderMappedEmailReceived) & " 'New one'"))
         Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.olFolderMappedEmailReceived) & " 'New contact'"))

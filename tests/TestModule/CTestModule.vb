@@ -107,6 +107,12 @@ Public Class CTestModule
                 Dim selector = [Enum].Parse(GetType(EventSelectors.EventSelectorType), a(0))
                 If a.Length = 1 Then Return m_engine.YSSubscribeToItemEvent(Me, selector)
                 Return m_engine.YSSubscribeToItemEvent(Me, selector, Folder(a(1)).EntryID, Folder(a(1)).StoreID)
+            Case "savefolder"
+                ' The settings YSSubscribeToMultipleItemEvents reads: folder a(3) as number a(2).
+                SaveSetting(a(0), a(1), "FolderCount", CInt(a(2)) + 1)
+                SaveSetting(a(0), a(1), "FolderEntryId" & a(2), Folder(a(3)).EntryID)
+                SaveSetting(a(0), a(1), "FolderStoreId" & a(2), Folder(a(3)).StoreID)
+                Return "saved"
             Case "subscribemultiple"
                 Return m_engine.YSSubscribeToMultipleItemEvents(Me, [Enum].Parse(GetType(EventSelectors.EventSelectorType), a(0)), a(1), a(2))
             Case "unsubscribeall"
