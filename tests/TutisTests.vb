@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports System.Threading.Tasks
 Imports Xunit
@@ -20,23 +21,32 @@ Public Class TutisTests
         Assert.Contains("Successfully disabled module RandomQuotes", log)
     End Sub
 
-    ' The start's checks through Tutis: its security check refuses the module, its update check
-    ' finds no update; turned on again in the main window, the module is checked and refused
-    ' again; at quit Tutis is told to exit.
+    ' Tutis is started for the start's checks: its security check refuses the module, its update
+    ' check, and About's Check now, find no update; at quit it is told to exit. (No wait before a
+    ' command that opens a modal window: the host would then run no command inside it.)
     <Fact>
     Public Sub StartChecksSecurityThenUpdatesThroughTutis()
         Dim host As New HostRun(withTutis:=True)
         host.SaveSetting("ElnetoSoftware", "LastUpdateCheck", "Never")
         WaitUntilNoTutisRuns()
-        Dim output As String = host.Run("wait 5000", "click Elneto Software Add-Ins", "click Random Quotes > On/Off", "wait 3000", "quit")
-        Dim log As String = host.Log
-        Assert.Contains("StartTutis" & vbTab & "Tutis started normally", log)
+        Dim output As String = host.Run("click Elneto Software Add-Ins", "click About...", "click Check For Updates...", "click OK", "wait 4000", "quit")
+        Assert.Contains("StartTutis" & vbTab & "Tutis started normally", host.Log)
         Assert.Contains("Tutis: No licence for RandomQuotes", output)
+        Assert.Contains("Tutis: Received TutisCommand: 1WindowsVersion=", output)
+        Assert.Contains("Tutis: Received TutisCommand: 2WindowsVersion=", output)
+        Assert.Equal(2, Regex.Matches(output, "No update found for: BeldeVo [0-9.]+, Random Quotes [0-9.]+").Count)
+        Assert.Contains("Tutis: Exiting", output)
+    End Sub
+
+    <Fact>
+    Public Sub ModuleTurnedOnAgainIsCheckedByTutisAgain()
+        Dim host As New HostRun(withTutis:=True)
+        WaitUntilNoTutisRuns()
+        host.Run("wait 5000", "click Elneto Software Add-Ins", "click Random Quotes > On/Off", "wait 3000", "quit")
+        Dim log As String = host.Log
         Dim enabled As Integer = log.IndexOf("YSEnableModule" & vbTab & "Loaded Random Quotes")
         Assert.InRange(log.IndexOf("Successfully disabled module RandomQuotes"), 0, enabled)
-        Assert.Contains("Successfully disabled module RandomQuotes", log.Substring(enabled))
-        Assert.Matches("Tutis: No update found for: BeldeVo [0-9.]+, Random Quotes [0-9.]+", output)
-        Assert.Contains("Tutis: Exiting", output)
+        Assert.Contains("Disable RandomQuotes", log.Substring(enabled))
     End Sub
 
     ' A volume licence file that can't be read: the engine doesn't start. Its message box holds
