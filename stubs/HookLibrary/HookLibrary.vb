@@ -1,6 +1,7 @@
 ' Stand-in for HookLibrary, the keyboard hook library the engine uses for module hotkeys.
 ' This hook is in-process: an IMessageFilter on the WinForms key messages of this program's own
-' windows, not a system-wide hook. Only the members that the engine and the modules call are here.
+' windows, not a system-wide hook. The modifiers of a stroke are those Control.ModifierKeys gives
+' and those whose key-down message the hook saw without their key-up. Only the members that the engine and the modules call are here.
 '
 ' The stroke text. When a key press matches a filter, the hook saves the pressed stroke with
 ' SaveSetting("ElnetoSoftware", "ElnetoSoftware", "KeyStroke", text) and then raises KeyPressed;
@@ -93,12 +94,16 @@ Namespace HookLibrary
 
         Private Const WM_KEYDOWN As Integer = &H100
         Private Const WM_SYSKEYDOWN As Integer = &H104
+        Private Const WM_KEYUP As Integer = &H101
+        Private Const WM_SYSKEYUP As Integer = &H105
         Private Const m_settingsApp As String = "ElnetoSoftware"
         Private Const m_settingsSection As String = "ElnetoSoftware"
         Private Const m_settingsKey As String = "KeyStroke"
 
         Private m_filters As New List(Of KeyStroke)
         Private m_installed As Boolean
+        ''' <summary>The modifier keys whose key-down message came through and whose key-up has not yet.</summary>
+        Private m_modifiersDown As System.Windows.Forms.Keys
         Private m_disposed As Boolean
 
         Public Event KeyPressed(ByVal sender As Object, ByVal e As KeyboardHookEventArgs)
@@ -147,12 +152,19 @@ Namespace HookLibrary
         ''' the key goes no further.
         ''' </summary>
         Private Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+            Dim key As System.Windows.Forms.Keys = CType(CInt(m.WParam.ToInt64() And &HFFFF), System.Windows.Forms.Keys)
+            Dim modifier As System.Windows.Forms.Keys = ModifierOf(key)
+            If m.Msg = WM_KEYUP OrElse m.Msg = WM_SYSKEYUP Then
+                m_modifiersDown = m_modifiersDown And Not modifier
+                Return False
+            End If
             If m.Msg <> WM_KEYDOWN AndAlso m.Msg <> WM_SYSKEYDOWN Then
                 Return False
             End If
+            m_modifiersDown = m_modifiersDown Or modifier
             Dim pressed As New KeyStroke
-            pressed.KeyCode = CType(CInt(m.WParam.ToInt64() And &HFFFF), System.Windows.Forms.Keys)
-            Dim modifiers As System.Windows.Forms.Keys = Control.ModifierKeys
+            pressed.KeyCode = key
+            Dim modifiers As System.Windows.Forms.Keys = Control.ModifierKeys Or m_modifiersDown
             pressed.Ctrl = (modifiers And System.Windows.Forms.Keys.Control) <> 0
             pressed.Alt = (modifiers And System.Windows.Forms.Keys.Alt) <> 0
             pressed.Shift = (modifiers And System.Windows.Forms.Keys.Shift) <> 0
@@ -171,6 +183,18 @@ Namespace HookLibrary
             SaveSetting(m_settingsApp, m_settingsSection, m_settingsKey, pressed.ToString())
             RaiseEvent KeyPressed(Me, New KeyboardHookEventArgs)
             Return True
+        End Function
+
+        Private Shared Function ModifierOf(ByVal key As System.Windows.Forms.Keys) As System.Windows.Forms.Keys
+            Select Case key
+                Case System.Windows.Forms.Keys.ControlKey, System.Windows.Forms.Keys.LControlKey, System.Windows.Forms.Keys.RControlKey
+                    Return System.Windows.Forms.Keys.Control
+                Case System.Windows.Forms.Keys.Menu, System.Windows.Forms.Keys.LMenu, System.Windows.Forms.Keys.RMenu
+                    Return System.Windows.Forms.Keys.Alt
+                Case System.Windows.Forms.Keys.ShiftKey, System.Windows.Forms.Keys.LShiftKey, System.Windows.Forms.Keys.RShiftKey
+                    Return System.Windows.Forms.Keys.Shift
+            End Select
+            Return System.Windows.Forms.Keys.None
         End Function
     End Class
 

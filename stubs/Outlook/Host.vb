@@ -295,7 +295,10 @@ Friend Class HostSession
         m_dialogsAtCommand = ModalDialogs()
         Try
             Dim line As String = Nothing
-            If m_commands.TryDequeue(line) Then RunCommand(line)
+            If Not m_commands.TryDequeue(line) Then Return
+            ' Should the command open a dialog, the timer starts the next one inside its loop.
+            If Not m_commands.IsEmpty Then m_retryTimer.Start()
+            RunCommand(line)
         Finally
             m_dialogsAtCommand = outerDialogs
         End Try
@@ -308,9 +311,10 @@ Friend Class HostSession
         m_waitTimer.Start()
     End Sub
 
+    ''' <summary>A timer's tick posts the pump, so that a command opening a dialog does not hold the timer.</summary>
     Private Sub WaitOver(sender As Object, e As EventArgs)
         CType(sender, Forms.Timer).Stop()
-        Pump()
+        m_marshal.BeginInvoke(New Forms.MethodInvoker(AddressOf Pump))
     End Sub
 
     Private Shared Function ModalDialogs() As Integer
@@ -713,7 +717,9 @@ Friend Class HostSession
         If control Is Nothing Then Return False
         If Not control.Enabled Then Throw New InvalidOperationException(name & " is disabled")
         Dim list = TryCast(control, Forms.ListControl)
-        If list IsNot Nothing Then
+        If TypeOf control Is Forms.NumericUpDown Then
+            CType(control, Forms.NumericUpDown).Value = CDec(value)
+        ElseIf list IsNot Nothing Then
             Dim index = If(TypeOf list Is Forms.ComboBox, CType(list, Forms.ComboBox).FindStringExact(value), CType(list, Forms.ListBox).FindStringExact(value))
             If index < 0 AndAlso (TypeOf list Is Forms.ListBox OrElse CType(list, Forms.ComboBox).DropDownStyle = Forms.ComboBoxStyle.DropDownList) Then Throw New ArgumentException("no item " & value & " in " & name)
             If index >= 0 Then list.SelectedIndex = index Else list.Text = value
@@ -776,11 +782,11 @@ Friend Class HostSession
     End Sub
 
     Private Shared Function Quoted(text As String) As String
-        Return """" & If(text, "").Replace(vbCrLf, "\n").Replace(vbLf, "\n") & """"
+        Return """" & If(text, "").Replace(vbCrLf, "\n").Replace(vbCr, "\n").Replace(vbLf, "\n") & """"
     End Function
 
     Private Shared Function ControlLine(control As Forms.Control) As String
-        Dim name = control.Name & " " & Quoted(control.Text)
+        Dim name = If(control.Name = "", "", control.Name & " ") & Quoted(control.Text)
         Select Case True
             Case TypeOf control Is Forms.CheckBox : Return "check " & name & If(CType(control, Forms.CheckBox).Checked, " checked", "")
             Case TypeOf control Is Forms.RadioButton : Return "option " & name & If(CType(control, Forms.RadioButton).Checked, " checked", "")

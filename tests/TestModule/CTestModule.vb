@@ -135,6 +135,12 @@ Public Class CTestModule
                 Return m_engine.YSDisableModule(a(0))
             Case "olapp"
                 Return m_engine.olApp.ActiveExplorer.Caption
+            Case "addhotkey"
+                Return m_engine.YSAddHotkey(Me, CYSUtil.YSUtil_ConvertToHotkey(a(0)))
+            Case "removehotkey"
+                Return m_engine.YSRemoveHotkey(Me, CYSUtil.YSUtil_ConvertToHotkey(a(0)))
+            Case "hotkeylist"
+                Return m_engine.YSGetHotkeyList().Count
             Case "cancel"
                 m_cancel = True
                 Return "True"
@@ -203,6 +209,7 @@ Public Class CTestModule
 
     Private Function YSHotkeyAction(ByRef theHotkey As KeyStroke) As Integer Implements IModuleAPI.YSHotkeyAction
         Log("YSHotkeyAction", theHotkey.ToString)
+        Run("hotkey")
     End Function
 
     Private Function YSItemEvent(ByRef EventSelector As EventSelectors.EventSelectorType, ByRef Item As Object, ByRef Cancel As Boolean, ByRef folderEntryId As String, ByRef folderStoreId As String) As Integer Implements IModuleAPI.YSItemEvent
