@@ -270,6 +270,7 @@ Friend Class frmChooseHotkey
 		kHotkey = System.Windows.Forms.Keys.F11
 		cboHotkey.Items.Add(kHotkey.ToString())
 		kHotkey = System.Windows.Forms.Keys.F12
+		cboHotkey.Items.Add(kHotkey.ToString())
 	End Sub
 	
 	Private Sub SetControlsWithLocalStrings()

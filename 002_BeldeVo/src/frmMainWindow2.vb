@@ -99,7 +99,7 @@ Friend Class frmMainWindow2
       Dim theProp As IModulePropAPI = GetNamedUIElement(theModuleRegistryName & "Prop")
       If Not theProp Is Nothing Then
         theProp.Enabled = False
-        grdModules.TextMatrix(grdModules.Row, 0) = False
+        grdModules.TextMatrix(grdModules.Row, 1) = False
         result = True
       End If
       theProp = Nothing

@@ -345,7 +345,7 @@ Namespace ElnetoShared
         ''' <summary>
         ''' Gives the window and its controls the colors of the chosen theme (ThemeName). "(No
         ''' Theme)", or a theme that is not loaded, leaves the window's own colors. Input fields
-        ''' keep theirs.
+        ''' keep their background and take the theme's text color.
         ''' </summary>
         Public Sub YSUtil_SetTheme(ByVal theForm As Object)
             Dim window As Control = TryCast(theForm, Control)
@@ -357,8 +357,11 @@ Namespace ElnetoShared
         End Sub
 
         Private Sub ApplyTheme(ByVal theControl As Control, ByVal backColor As Color, ByVal foreColor As Color)
-            If TypeOf theControl Is TextBoxBase OrElse TypeOf theControl Is ListControl OrElse
-               TypeOf theControl Is DataGridView OrElse TypeOf theControl Is UpDownBase Then Exit Sub
+            If TypeOf theControl Is DataGridView Then Exit Sub
+            If TypeOf theControl Is TextBoxBase OrElse TypeOf theControl Is ListControl OrElse TypeOf theControl Is UpDownBase Then
+                theControl.ForeColor = foreColor
+                Exit Sub
+            End If
             theControl.BackColor = backColor
             theControl.ForeColor = foreColor
             For Each child As Control In theControl.Controls

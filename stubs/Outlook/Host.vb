@@ -623,6 +623,9 @@ Friend Class HostSession
         Console.WriteLine("subject: " & item.Subject)
         Dim mail = TryCast(item, Outlook.MailItem)
         If mail IsNot Nothing Then Console.WriteLine("to: " & mail.To & If(mail.CC <> "", "; cc: " & mail.CC, ""))
+        For i As Integer = 1 To item.Attachments.Count
+            Console.WriteLine("attachment: " & item.Attachments.Item(i).DisplayName & " (" & item.Attachments.Item(i).Size & " bytes)")
+        Next
         Console.WriteLine("format: " & item.BodyFormat.ToString() & "; importance: " & item.Importance.ToString())
         Select Case item.BodyFormat
             Case Outlook.OlBodyFormat.olFormatHTML : Console.WriteLine("html: " & item.HTMLBody)
