@@ -318,7 +318,7 @@ Friend Class HostSession
     End Sub
 
     Private Shared Function ModalDialogs() As Integer
-        Return Forms.Application.OpenForms.Cast(Of Forms.Form)().Count(Function(form) form.Modal AndAlso form.Visible)
+        Return Forms.Application.OpenForms.Cast(Of Forms.Form)().Count(Function(form) form.Modal AndAlso form.Visible AndAlso form.DialogResult = Forms.DialogResult.None)
     End Function
 
     Private Sub RunCommand(line As String)
@@ -810,7 +810,7 @@ Friend Class HostSession
                 Dim columns = grid.Columns.Cast(Of Forms.DataGridViewColumn)().Where(Function(c) c.Visible AndAlso Not TypeOf c Is Forms.DataGridViewImageColumn).ToList()
                 Dim lines As New List(Of String) From {"grid " & control.Name & ": " & String.Join(" | ", columns.Select(Function(c) c.HeaderText))}
                 For Each row As Forms.DataGridViewRow In grid.Rows
-                    lines.Add("    " & If(row.Selected, "*", " ") & (row.Index + 1) & ". " & String.Join(" | ", columns.Select(Function(c) CellText(row.Cells(c.Index).Value))))
+                    lines.Add("    " & If(grid.CurrentCell IsNot Nothing AndAlso grid.CurrentCell.RowIndex = row.Index, "*", " ") & (row.Index + 1) & ". " & String.Join(" | ", columns.Select(Function(c) CellText(row.Cells(c.Index).Value))))
                 Next
                 Return String.Join(vbCrLf, lines)
         End Select
