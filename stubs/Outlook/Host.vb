@@ -295,7 +295,10 @@ Friend Class HostSession
         m_dialogsAtCommand = ModalDialogs()
         Try
             Dim line As String = Nothing
-            If m_commands.TryDequeue(line) Then RunCommand(line)
+            If Not m_commands.TryDequeue(line) Then Return
+            ' Should the command open a dialog, the timer starts the next one inside its loop.
+            If Not m_commands.IsEmpty Then m_retryTimer.Start()
+            RunCommand(line)
         Finally
             m_dialogsAtCommand = outerDialogs
         End Try
@@ -308,13 +311,14 @@ Friend Class HostSession
         m_waitTimer.Start()
     End Sub
 
+    ''' <summary>A timer's tick posts the pump, so that a command opening a dialog does not hold the timer.</summary>
     Private Sub WaitOver(sender As Object, e As EventArgs)
         CType(sender, Forms.Timer).Stop()
-        Pump()
+        m_marshal.BeginInvoke(New Forms.MethodInvoker(AddressOf Pump))
     End Sub
 
     Private Shared Function ModalDialogs() As Integer
-        Return Forms.Application.OpenForms.Cast(Of Forms.Form)().Count(Function(form) form.Modal AndAlso form.Visible)
+        Return Forms.Application.OpenForms.Cast(Of Forms.Form)().Count(Function(form) form.Modal AndAlso form.Visible AndAlso form.DialogResult = Forms.DialogResult.None)
     End Function
 
     Private Sub RunCommand(line As String)
@@ -619,6 +623,9 @@ Friend Class HostSession
         Console.WriteLine("subject: " & item.Subject)
         Dim mail = TryCast(item, Outlook.MailItem)
         If mail IsNot Nothing Then Console.WriteLine("to: " & mail.To & If(mail.CC <> "", "; cc: " & mail.CC, ""))
+        For i As Integer = 1 To item.Attachments.Count
+            Console.WriteLine("attachment: " & item.Attachments.Item(i).DisplayName & " (" & item.Attachments.Item(i).Size & " bytes)")
+        Next
         Console.WriteLine("format: " & item.BodyFormat.ToString() & "; importance: " & item.Importance.ToString())
         Select Case item.BodyFormat
             Case Outlook.OlBodyFormat.olFormatHTML : Console.WriteLine("html: " & item.HTMLBody)
@@ -713,7 +720,9 @@ Friend Class HostSession
         If control Is Nothing Then Return False
         If Not control.Enabled Then Throw New InvalidOperationException(name & " is disabled")
         Dim list = TryCast(control, Forms.ListControl)
-        If list IsNot Nothing Then
+        If TypeOf control Is Forms.NumericUpDown Then
+            CType(control, Forms.NumericUpDown).Value = CDec(value)
+        ElseIf list IsNot Nothing Then
             Dim index = If(TypeOf list Is Forms.ComboBox, CType(list, Forms.ComboBox).FindStringExact(value), CType(list, Forms.ListBox).FindStringExact(value))
             If index < 0 AndAlso (TypeOf list Is Forms.ListBox OrElse CType(list, Forms.ComboBox).DropDownStyle = Forms.ComboBoxStyle.DropDownList) Then Throw New ArgumentException("no item " & value & " in " & name)
             If index >= 0 Then list.SelectedIndex = index Else list.Text = value
@@ -776,11 +785,11 @@ Friend Class HostSession
     End Sub
 
     Private Shared Function Quoted(text As String) As String
-        Return """" & If(text, "").Replace(vbCrLf, "\n").Replace(vbLf, "\n") & """"
+        Return """" & If(text, "").Replace(vbCrLf, "\n").Replace(vbCr, "\n").Replace(vbLf, "\n") & """"
     End Function
 
     Private Shared Function ControlLine(control As Forms.Control) As String
-        Dim name = control.Name & " " & Quoted(control.Text)
+        Dim name = If(control.Name = "", "", control.Name & " ") & Quoted(control.Text)
         Select Case True
             Case TypeOf control Is Forms.CheckBox : Return "check " & name & If(CType(control, Forms.CheckBox).Checked, " checked", "")
             Case TypeOf control Is Forms.RadioButton : Return "option " & name & If(CType(control, Forms.RadioButton).Checked, " checked", "")
@@ -801,7 +810,7 @@ Friend Class HostSession
                 Dim columns = grid.Columns.Cast(Of Forms.DataGridViewColumn)().Where(Function(c) c.Visible AndAlso Not TypeOf c Is Forms.DataGridViewImageColumn).ToList()
                 Dim lines As New List(Of String) From {"grid " & control.Name & ": " & String.Join(" | ", columns.Select(Function(c) c.HeaderText))}
                 For Each row As Forms.DataGridViewRow In grid.Rows
-                    lines.Add("    " & If(row.Selected, "*", " ") & (row.Index + 1) & ". " & String.Join(" | ", columns.Select(Function(c) CellText(row.Cells(c.Index).Value))))
+                    lines.Add("    " & If(grid.CurrentCell IsNot Nothing AndAlso grid.CurrentCell.RowIndex = row.Index, "*", " ") & (row.Index + 1) & ". " & String.Join(" | ", columns.Select(Function(c) CellText(row.Cells(c.Index).Value))))
                 Next
                 Return String.Join(vbCrLf, lines)
         End Select
