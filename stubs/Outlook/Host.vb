@@ -88,6 +88,15 @@ Friend Class HostSession
     ''' </summary>
     Private Sub Start()
         Dim custom As Array = New Object() {}
+        AddHandler m_waitTimer.Tick, AddressOf WaitOver
+        m_retryTimer.Interval = 50
+        AddHandler m_retryTimer.Tick, AddressOf WaitOver
+        ' The start runs as a command does: a message box it shows (the volume licence's) takes
+        ' the commands read meanwhile.
+        m_dialogsAtCommand = 0
+        Dim reader As New Thread(AddressOf ReadCommands)
+        reader.IsBackground = True
+        reader.Start()
         Try
             Dim inbox = m_app.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox)
             Dim explorer As Outlook._Explorer = m_app.Explorers.Add(inbox)
@@ -123,13 +132,9 @@ Friend Class HostSession
         m_reminderTimer.Interval = 1000
         AddHandler m_reminderTimer.Tick, AddressOf RaiseDueReminders
         m_reminderTimer.Start()
-        AddHandler m_waitTimer.Tick, AddressOf WaitOver
-        m_retryTimer.Interval = 50
-        AddHandler m_retryTimer.Tick, AddressOf WaitOver
         Console.WriteLine("Outlook started with " & String.Join(", ", m_progIds))
-        Dim reader As New Thread(AddressOf ReadCommands)
-        reader.IsBackground = True
-        reader.Start()
+        m_dialogsAtCommand = -1
+        m_marshal.BeginInvoke(New Forms.MethodInvoker(AddressOf Pump))
     End Sub
 
     ''' <summary>Outlook's end: its windows close, then Quit, OnBeginShutdown and OnDisconnection.</summary>
