@@ -10,7 +10,7 @@ Public Class WindowTests
     Private m_host As HostRun
 
     Private Function RunWithModule(script As String, ParamArray commands() As String) As String
-        m_host = New HostRun()
+        If m_host Is Nothing Then m_host = New HostRun()
         For Each pair In {({"TestModule", "TestModule.dll"}), ({"TestModuleProp", "TestModuleProp.dll"})}
             File.Copy(Path.Combine(AppContext.BaseDirectory, "..", pair(0), "bin", pair(1)), Path.Combine(m_host.AddInFolder, pair(1)))
         Next
@@ -68,7 +68,8 @@ Public Class WindowTests
             "click OK", "click Yes",
             "click Options...", "show", "click Send To Support...", "show", "close",
             "click View Queue...", "show", "quit")
-        Assert.Contains("list cmbThemePicker", Shown(output, 1))
+        ' The default theme is among those offered: the ones whose colors the engine knows.
+        Assert.Contains("list cmbThemePicker ""ElnetoOffice2013Gray"" items: (No Theme) | ElnetoOffice2013Gray | Office2010Blue", Shown(output, 1))
         Assert.Contains("text nudSharedMailboxInterval ""10""", Shown(output, 1))
         Assert.Contains("should be at least 10 seconds", Shown(output, 2))
         Assert.Contains("cannot be found", Shown(output, 3))
@@ -83,6 +84,27 @@ Public Class WindowTests
         ' View queue.
         Assert.Contains("form: Engine Queue (frmQueue)", Shown(output, 6))
         Assert.Contains("tabs DockingTabQueue: [Queue], Queue History, Add-in Status", Shown(output, 6))
+    End Sub
+
+    <Fact>
+    Public Sub QueueWindowShownAtStartFollowsTheQueue()
+        ' The module subscribes the Inbox and holds the queue with Busy until its hotkey says Ready.
+        m_host = New HostRun()
+        m_host.SaveSetting("ElnetoSoftware", "ShowQueue", "True")
+        Dim output = RunWithModule(
+            "startup addhotkey Ctrl+Alt+Q" & vbLf & "explorer subscribe olFolderMappedEmailReceived|Inbox" & vbLf &
+            "explorer message EngineQueue|TestModule;Status:Busy" & vbLf & "hotkey message EngineQueue|TestModule;Status:Ready" & vbLf &
+            "itemevent queue Processing" & vbLf & "itemevent queue Done|Sent" & vbLf,
+            "wait 1500", "click Add-in Status", "wait 700", "show", "deliver Inbox New one", "wait 3500",
+            "click Queue", "wait 700", "show", "click Queue History", "wait 700", "show",
+            "press Ctrl+Alt+Q", "wait 2000", "show", "close", "quit")
+        Assert.Contains("TestModule | Busy | 1 | \\user@example.com\Inbox; ", Shown(output, 1))
+        Assert.Matches("1\. TestModule \| [^|]+ \| Queued \| New one \| ", Shown(output, 2))
+        ' The history tab, selected before the module goes on, is refreshed by the engine's move.
+        Assert.DoesNotContain("New one", Shown(output, 3))
+        Assert.Matches("1\. TestModule \| [^|]+ \| Sent \| New one \| ", Shown(output, 4))
+        ' Closed by the user: not shown at the next start.
+        Assert.Matches("name=""ShowQueue""\s+type=""string"">False<", SettingsText())
     End Sub
 
     <Fact>

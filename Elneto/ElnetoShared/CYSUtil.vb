@@ -333,13 +333,19 @@ Namespace ElnetoShared
             End Using
         End Function
 
-        ''' <summary>Loads the maker's themes: the colors of a window's background and text.</summary>
+        ''' <summary>
+        ''' Loads the maker's themes, the colors of a window's background and text, and registers
+        ''' them with the theme controller, whose list the Preferences window offers.
+        ''' </summary>
         Public Sub YSUtil_InitThemes()
             m_themes = New Dictionary(Of String, Color())(StringComparer.OrdinalIgnoreCase)
             m_themes.Add("ElnetoOffice2013Gray", {Color.FromArgb(225, 225, 225), Color.FromArgb(38, 38, 38)})
             m_themes.Add("Office2013Gray", {Color.FromArgb(240, 240, 240), Color.FromArgb(68, 68, 68)})
             m_themes.Add("Office2013White", {Color.White, Color.FromArgb(38, 38, 38)})
             m_themes.Add("Office2010Blue", {Color.FromArgb(207, 221, 238), Color.FromArgb(21, 66, 139)})
+            For Each themeName As String In m_themes.Keys
+                C1.Win.C1Themes.C1ThemeController.RegisterTheme(themeName)
+            Next
         End Sub
 
         ''' <summary>
