@@ -9,9 +9,6 @@ Imports System.IO
 Public Class HostRun
     Public ReadOnly AddInFolder As String
     Public ReadOnly HomeFolder As String
-    ' A run still going after this many milliseconds is ended (a message box that nothing clicks
-    ' holds it).
-    Public TimeLimit As Integer = 120000
 
     Public Sub New(Optional withTutis As Boolean = False)
         Dim root As String = Path.Combine(Path.GetTempPath(), "beldevo-test-" & Guid.NewGuid().ToString("N"))
@@ -67,7 +64,8 @@ Public Class HostRun
                 proc.StandardInput.WriteLine(command)
             Next
             proc.StandardInput.Close()
-            If Not proc.WaitForExit(TimeLimit) Then proc.Kill()
+            ' A run still going after two minutes is ended (a message box that nothing clicks holds it).
+            If Not proc.WaitForExit(120000) Then proc.Kill()
             Return output.Result & errors.Result
         End Using
     End Function

@@ -55,8 +55,8 @@ Public Class TutisTests
     Public Sub VolumeLicenceFileIsRefused()
         Dim host As New HostRun()
         System.IO.File.WriteAllText(Path.Combine(host.AddInFolder, "Company.licx"), "<licence/>")
-        host.TimeLimit = 20000
-        host.Run("quit")
+        Dim output As String = host.Run("show", "click OK", "quit")
+        Assert.Contains("message: ""Error occurred.  Reason: Volume Licenses Expired", output)
         Assert.Contains("Volume Licenses Expired", host.Log)
         Assert.DoesNotContain("Loaded Random Quotes", host.Log)
     End Sub
