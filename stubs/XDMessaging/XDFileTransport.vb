@@ -148,7 +148,7 @@ Namespace XDMessaging.Lite
                 Directory.CreateDirectory(folder)
                 Dim watch As New ChannelWatch
                 watch.Folder = folder
-                watch.RegisteredTicks = DateTime.UtcNow.Ticks
+                watch.RegisteredTicks = Process.GetCurrentProcess().StartTime.ToUniversalTime().Ticks
                 Try
                     watch.Watcher = New FileSystemWatcher(folder, "*" & XDFileChannels.MessageExtension)
                     AddHandler watch.Watcher.Created, AddressOf OnFolderChanged

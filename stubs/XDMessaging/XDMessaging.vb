@@ -2,7 +2,8 @@
 ' Only the members that the engine and Tutis call are here. A message is a file in a channel's
 ' folder (see XDMessaging.Lite, XDFileTransport.vb); every listener
 ' that registered the channel, in this process or another, watches that folder and raises
-' MessageReceived once for each message sent after it registered.
+' MessageReceived once for each message sent since its process started (so a program that is
+' just starting still gets what was sent to it meanwhile).
 Imports System.Threading
 
 Namespace XDMessaging
@@ -61,7 +62,7 @@ Namespace XDMessaging
         Inherits IDisposable
 
         ''' <summary>
-        ''' Raised once for each message sent on a registered channel after it was registered.
+        ''' Raised once for each message sent on a registered channel since this process started.
         ''' </summary>
         Event MessageReceived As XDListenerEventHandler
 
