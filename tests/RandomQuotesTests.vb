@@ -34,6 +34,15 @@ Public Class RandomQuotesTests
     End Function
 
     <Fact>
+    Public Sub MissingQuotesFileGivesTheModulesMessageAndLogLine()
+        Dim host As New HostRun()
+        host.SaveSetting("RandomQuotes", "QuotesFile", Path.Combine(host.HomeFolder, "missing.txt"))
+        Dim output As String = host.Run("new mail", "wait 500", "click Insert Random Quote", "show", "click OK", "quit")
+        Assert.Contains("message: ""Error: Unable to obtain quote.  Reason: The quotes file (at " & Path.Combine(host.HomeFolder, "missing.txt") & ") cannot be found.""", output)
+        Assert.Contains("RandomQuotes.InsertRandomQuote" & vbTab & "Error occurred: Unable to obtain quote.", host.Log)
+    End Sub
+
+    <Fact>
     Public Sub SendingANewMailAddsAQuoteInItsFormatButNotToAReply()
         Dim host As New HostRun()
         host.SaveSetting("RandomQuotes", "QuotesFile", QuotesFile("Alpha one", "", "Beta two"))

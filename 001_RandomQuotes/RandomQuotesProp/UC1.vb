@@ -28,6 +28,10 @@ Public Class UC1
         Size = New System.Drawing.Size(360, 100)
     End Sub
 
+    Private Sub UC1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        LoadValues()
+    End Sub
+
     Public Sub SetHost(ByVal host As Object) Implements IModulePropAPI.SetHost
         m_host = host
     End Sub
