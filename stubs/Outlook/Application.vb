@@ -360,19 +360,7 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Accounts
-        Private ReadOnly m_list As New List(Of Account)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Account
-            Get
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
+        Inherits OutlookCollection(Of Account)
 
         Friend Sub Add(account As Account)
             m_list.Add(account)

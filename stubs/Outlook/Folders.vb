@@ -6,25 +6,7 @@ Imports System.Text.RegularExpressions
 Namespace Microsoft.Office.Interop.Outlook
 
     Public Class Stores
-        Private ReadOnly m_list As New List(Of Store)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Store
-            Get
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Friend ReadOnly Property All As List(Of Store)
-            Get
-                Return m_list
-            End Get
-        End Property
+        Inherits OutlookCollection(Of Store)
 
         Friend Sub Add(store As Store)
             m_list.Add(store)
@@ -106,19 +88,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
     ''' <summary>The store's rules; the stand-in's store has none.</summary>
     Public Class Rules
-        Private ReadOnly m_list As New List(Of Object)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Object
-            Get
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
+        Inherits OutlookCollection(Of Object)
     End Class
 
     Public Class MAPIFolder
@@ -225,42 +195,18 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Folders
+        Inherits OutlookCollection(Of MAPIFolder)
+
         Public Event FolderAdd(Folder As MAPIFolder)
         Public Event FolderChange(Folder As MAPIFolder)
         Public Event FolderRemove()
 
-        Private ReadOnly m_list As New List(Of MAPIFolder)
-
         Friend Sub New(parent As Object)
+            MyBase.New(Function(f) f.Name, "folder")
             Me.Parent = parent
         End Sub
 
         Public ReadOnly Property Parent As Object
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        ''' <summary>By 1-based index or by name.</summary>
-        Default Public ReadOnly Property Item(Index As Object) As MAPIFolder
-            Get
-                If TypeOf Index Is String Then
-                    For Each folder As MAPIFolder In m_list
-                        If String.Equals(folder.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return folder
-                    Next
-                    Throw New ArgumentException("No folder " & CStr(Index))
-                End If
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Friend ReadOnly Property All As List(Of MAPIFolder)
-            Get
-                Return m_list
-            End Get
-        End Property
 
         Friend Sub Insert(folder As MAPIFolder)
             m_list.Add(folder)
@@ -273,36 +219,18 @@ Namespace Microsoft.Office.Interop.Outlook
 
     ''' <summary>The items of a folder (or the result of a Restrict on them).</summary>
     Public Class Items
+        Inherits OutlookCollection(Of OutlookItem)
+
         Public Event ItemAdd(Item As Object)
         Public Event ItemChange(Item As Object)
         Public Event ItemRemove()
 
-        Private ReadOnly m_list As New List(Of OutlookItem)
-
         Friend Sub New(parent As MAPIFolder)
+            MyBase.New(Function(i) i.Subject, "item")
             Me.Parent = parent
         End Sub
 
         Public ReadOnly Property Parent As MAPIFolder
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        ''' <summary>By 1-based index or by subject.</summary>
-        Default Public ReadOnly Property Item(Index As Object) As Object
-            Get
-                If TypeOf Index Is String Then
-                    For Each theItem As OutlookItem In m_list
-                        If String.Equals(theItem.Subject, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return theItem
-                    Next
-                    Throw New ArgumentException("No item " & CStr(Index))
-                End If
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
 
         ''' <summary>
         ''' The items that pass a filter of the form "[Property] op 'value'" (op one of =, &lt;&gt;,
@@ -336,12 +264,6 @@ Namespace Microsoft.Office.Interop.Outlook
             Next
             Return result
         End Function
-
-        Friend ReadOnly Property All As List(Of OutlookItem)
-            Get
-                Return m_list
-            End Get
-        End Property
 
         ''' <summary>The item received (or last changed) most recently.</summary>
         Friend Function Newest() As OutlookItem

@@ -425,25 +425,13 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Recipients
-        Private ReadOnly m_list As New List(Of Recipient)
+        Inherits OutlookCollection(Of Recipient)
 
         Friend Sub New(parent As Object)
             Me.Parent = parent
         End Sub
 
         Public ReadOnly Property Parent As Object
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Recipient
-            Get
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
 
         ''' <summary>A To recipient with the name (or address).</summary>
         Public Function Add(Name As String) As Recipient
@@ -463,12 +451,6 @@ Namespace Microsoft.Office.Interop.Outlook
             Next
             Return all
         End Function
-
-        Friend ReadOnly Property All As List(Of Recipient)
-            Get
-                Return m_list
-            End Get
-        End Property
 
         Friend Function Names(type As OlMailRecipientType) As String
             Dim result As New List(Of String)
@@ -506,25 +488,13 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Attachments
-        Private ReadOnly m_list As New List(Of Attachment)
+        Inherits OutlookCollection(Of Attachment)
 
         Friend Sub New(parent As Object)
             Me.Parent = parent
         End Sub
 
         Public ReadOnly Property Parent As Object
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Attachment
-            Get
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
 
         ''' <summary>Attaches a copy of the file.</summary>
         Public Function Add(Source As Object, Optional Type As Object = Nothing, Optional Position As Object = Nothing, Optional DisplayName As Object = Nothing) As Attachment
@@ -561,19 +531,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
     ''' <summary>The attachments selected in a window.</summary>
     Public Class AttachmentSelection
-        Private ReadOnly m_list As New List(Of Attachment)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Attachment
-            Get
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
+        Inherits OutlookCollection(Of Attachment)
     End Class
 
 End Namespace

@@ -51,26 +51,11 @@ Namespace Microsoft.Office.Core
     End Class
 
     Public Class COMAddIns
-        Private ReadOnly m_list As New List(Of COMAddIn)
+        Inherits Microsoft.Office.Interop.Outlook.OutlookCollection(Of COMAddIn)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        ''' <summary>By 1-based index or by ProgId.</summary>
-        Default Public ReadOnly Property Item(Index As Object) As COMAddIn
-            Get
-                If TypeOf Index Is String Then
-                    For Each addIn As COMAddIn In m_list
-                        If String.Equals(addIn.ProgId, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return addIn
-                    Next
-                    Throw New ArgumentException("No add-in " & CStr(Index))
-                End If
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
+        Public Sub New()
+            MyBase.New(Function(a) a.ProgId, "add-in")
+        End Sub
 
         Friend Sub Add(addIn As COMAddIn)
             m_list.Add(addIn)
@@ -79,32 +64,14 @@ Namespace Microsoft.Office.Core
 
     ''' <summary>The command bars of one window (an Explorer or an Inspector).</summary>
     Public Class CommandBars
-        Private ReadOnly m_list As New List(Of CommandBar)
+        Inherits Microsoft.Office.Interop.Outlook.OutlookCollection(Of CommandBar)
 
         Public Sub New(parent As Object)
+            MyBase.New(Function(b) b.Name, "command bar")
             Me.Parent = parent
         End Sub
 
         Public ReadOnly Property Parent As Object
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        ''' <summary>By 1-based index or by name.</summary>
-        Default Public ReadOnly Property Item(Index As Object) As CommandBar
-            Get
-                If TypeOf Index Is String Then
-                    For Each bar As CommandBar In m_list
-                        If String.Equals(bar.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return bar
-                    Next
-                    Throw New ArgumentException("No command bar " & CStr(Index))
-                End If
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
 
         Public ReadOnly Property ActiveMenuBar As CommandBar
             Get
@@ -168,32 +135,14 @@ Namespace Microsoft.Office.Core
     End Class
 
     Public Class CommandBarControls
-        Private ReadOnly m_list As New List(Of CommandBarControl)
+        Inherits Microsoft.Office.Interop.Outlook.OutlookCollection(Of CommandBarControl)
 
         Public Sub New(parent As CommandBar)
+            MyBase.New(Function(c) c.Caption, "control")
             Me.Parent = parent
         End Sub
 
         Public ReadOnly Property Parent As CommandBar
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        ''' <summary>By 1-based index or by caption.</summary>
-        Default Public ReadOnly Property Item(Index As Object) As CommandBarControl
-            Get
-                If TypeOf Index Is String Then
-                    For Each control As CommandBarControl In m_list
-                        If String.Equals(control.Caption, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return control
-                    Next
-                    Throw New ArgumentException("No control " & CStr(Index))
-                End If
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
 
         ''' <summary>A new button (or popup, for msoControlPopup) at the end, or before the 1-based Before.</summary>
         Public Function Add(Optional Type As Object = Nothing, Optional Id As Object = Nothing, Optional Parameter As Object = Nothing, Optional Before As Object = Nothing, Optional Temporary As Object = Nothing) As CommandBarControl
@@ -212,12 +161,6 @@ Namespace Microsoft.Office.Core
             End If
             Return control
         End Function
-
-        Friend ReadOnly Property All As List(Of CommandBarControl)
-            Get
-                Return m_list
-            End Get
-        End Property
 
         Friend Sub Insert(control As CommandBarControl, position As Integer)
             control.m_parent = Parent

@@ -6,10 +6,11 @@ Imports Microsoft.Office.Core
 Namespace Microsoft.Office.Interop.Outlook
 
     Public Class Explorers
+        Inherits OutlookCollection(Of Explorer)
+
         Public Event NewExplorer(Explorer As Explorer)
 
         Private ReadOnly m_application As Application
-        Private ReadOnly m_list As New List(Of Explorer)
 
         Friend Sub New(application As Application)
             m_application = application
@@ -21,28 +22,10 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Explorer
-            Get
-                Return m_list(CInt(Index) - 1)
-            End Get
-        End Property
-
         ''' <summary>A new explorer on the folder; it opens with Display.</summary>
         Public Function Add(Folder As MAPIFolder) As Explorer
             Return New Explorer(m_application, Folder)
         End Function
-
-        Friend ReadOnly Property All As List(Of Explorer)
-            Get
-                Return m_list
-            End Get
-        End Property
 
         ''' <summary>NewExplorer is raised for a window opened later, not for the one Outlook opens with.</summary>
         Friend Sub Opened(explorer As Explorer, Optional raiseNewExplorer As Boolean = True)
@@ -200,10 +183,11 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Inspectors
+        Inherits OutlookCollection(Of Inspector)
+
         Public Event NewInspector(Inspector As Inspector)
 
         Private ReadOnly m_application As Application
-        Private ReadOnly m_list As New List(Of Inspector)
 
         ''' <summary>What the host does when a window opens (its ribbon), before the window's Activate.</summary>
         Friend WindowOpening As Action(Of Object)
@@ -215,18 +199,6 @@ Namespace Microsoft.Office.Interop.Outlook
         Public ReadOnly Property Application As Application
             Get
                 Return m_application
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Inspector
-            Get
-                Return m_list(CInt(Index) - 1)
             End Get
         End Property
 

@@ -25,7 +25,6 @@ Namespace Redemption
                 Return RDOAccount.FromOutlookAccount(m_session, m_session.LoggedOnNamespace.Accounts.Item(Index))
             End Get
         End Property
-
     End Class
 
     Public Class RDOAccount
@@ -49,6 +48,20 @@ Namespace Redemption
         Public ReadOnly Property Name As String
             Get
                 Return m_account.DisplayName
+            End Get
+        End Property
+
+        ''' <summary>The account's user name (the POP3, IMAP, HTTP and LDAP accounts have it).</summary>
+        Public ReadOnly Property UserName As String
+            Get
+                Return OutlookAccount.UserName
+            End Get
+        End Property
+
+        ''' <summary>The account's address (the POP3, IMAP and HTTP accounts have it).</summary>
+        Public ReadOnly Property SMTPAddress As String
+            Get
+                Return OutlookAccount.SmtpAddress
             End Get
         End Property
 
@@ -90,7 +103,6 @@ Namespace Redemption
                 Return RDOStore.FromOutlookStore(m_session, m_account.DeliveryStore)
             End Get
         End Property
-
     End Class
 
     Public Class RDOPOP3Account
@@ -105,19 +117,6 @@ Namespace Redemption
                 Return ""
             End Get
         End Property
-
-        Public ReadOnly Property UserName As String
-            Get
-                Return OutlookAccount.UserName
-            End Get
-        End Property
-
-        Public ReadOnly Property SMTPAddress As String
-            Get
-                Return OutlookAccount.SmtpAddress
-            End Get
-        End Property
-
     End Class
 
     Public Class RDOIMAPAccount
@@ -132,19 +131,6 @@ Namespace Redemption
                 Return ""
             End Get
         End Property
-
-        Public ReadOnly Property UserName As String
-            Get
-                Return OutlookAccount.UserName
-            End Get
-        End Property
-
-        Public ReadOnly Property SMTPAddress As String
-            Get
-                Return OutlookAccount.SmtpAddress
-            End Get
-        End Property
-
     End Class
 
     Public Class RDOHTTPAccount
@@ -159,19 +145,6 @@ Namespace Redemption
                 Return ""
             End Get
         End Property
-
-        Public ReadOnly Property UserName As String
-            Get
-                Return OutlookAccount.UserName
-            End Get
-        End Property
-
-        Public ReadOnly Property SMTPAddress As String
-            Get
-                Return OutlookAccount.SmtpAddress
-            End Get
-        End Property
-
     End Class
 
     Public Class RDOLDAPAccount
@@ -186,13 +159,6 @@ Namespace Redemption
                 Return ""
             End Get
         End Property
-
-        Public ReadOnly Property UserName As String
-            Get
-                Return OutlookAccount.UserName
-            End Get
-        End Property
-
     End Class
 
     Public Class RDOEASAccount
@@ -219,7 +185,6 @@ Namespace Redemption
                 Return OutlookAccount.SmtpAddress
             End Get
         End Property
-
     End Class
 
     Public Class RDOExchangeAccount
@@ -240,7 +205,6 @@ Namespace Redemption
                 Return CurrentUser
             End Get
         End Property
-
     End Class
 
     Public Class RDOPSTAccount
@@ -255,7 +219,6 @@ Namespace Redemption
                 Return DeliveryStore
             End Get
         End Property
-
     End Class
 
     Public Class RDOAddressEntry
@@ -279,7 +242,6 @@ Namespace Redemption
                 Return m_smtpAddress
             End Get
         End Property
-
     End Class
 
 End Namespace
