@@ -25,6 +25,9 @@ Public Class WindowTests
 
     <Fact>
     Public Sub MainWindowSwitchesModulesAsksToSaveAndAboutSavesItsOptions()
+        ' Test Module, shown last time, is the selected row when the licence check refuses Random Quotes.
+        m_host = New HostRun()
+        m_host.SaveSetting("ElnetoSoftware", "LastModuleDisplay", "TestModule")
         Dim output = RunWithModule("",
             "click Elneto Software Add-Ins", "show",
             "click Test Module > On/Off", "show", "click Test Module > On/Off", "show",
@@ -33,7 +36,7 @@ Public Class WindowTests
             "set txtNote two", "click Random Quotes", "click Yes",
             "click About...", "show", "click chkAutoUpdates", "set txtUpdateFrequencyInDays 30", "click OK",
             "click About...", "show", "close", "quit")
-        ' The first show: both modules with their boxes, the licence check has turned Random Quotes off.
+        ' The first show: both modules with their boxes, the licence check has turned Random Quotes' own row off.
         Assert.Contains("1. [ ] | Random Quotes", Shown(output, 1))
         Assert.Contains("2. [x] | Test Module", Shown(output, 1))
         ' Off and on through grid column 1.
@@ -64,7 +67,7 @@ Public Class WindowTests
         Dim output = RunWithModule("",
             "click Elneto Software Add-Ins", "click Options...", "show",
             "set nudSharedMailboxInterval 5", "click OK", "show", "click No",
-            "set nudSharedMailboxInterval 20", "set txtAppDataFolder " & folder, "click OK", "show", "click Cancel",
+            "set nudSharedMailboxInterval 20", "set txtAppDataFolder " & folder, "set txtLogFilePathName " & folder & "/my.log", "click OK", "show", "click Cancel",
             "click OK", "click Yes",
             "click Options...", "show", "click Send To Support...", "show", "close",
             "click View Queue...", "show", "quit")
@@ -77,10 +80,12 @@ Public Class WindowTests
         Assert.Contains("text nudSharedMailboxInterval ""20""", Shown(output, 4))
         Assert.Contains(folder, Shown(output, 4))
         Assert.True(Directory.Exists(folder))
+        ' The log path typed with "/" is split into its folder and file name, and that file is the log from then on.
+        Assert.Contains("text txtLogFilePathName """ & folder & "/my.log""", Shown(output, 4))
         ' Send to support: the machine information is logged, and a mail to support is displayed with the log.
-        Assert.Contains("MachineInformation" & vbTab & "Account Name: ", m_host.Log)
+        Assert.Contains("MachineInformation" & vbTab & "Account Name: ", File.ReadAllText(Path.Combine(folder, "my.log")))
         Assert.Contains("to: TechSupport@helpdesk.example", Shown(output, 5))
-        Assert.Contains("attachment: ElnetoSoftwareLog.txt", Shown(output, 5))
+        Assert.Contains("attachment: my.log", Shown(output, 5))
         ' View queue.
         Assert.Contains("form: Engine Queue (frmQueue)", Shown(output, 6))
         Assert.Contains("tabs DockingTabQueue: [Queue], Queue History, Add-in Status", Shown(output, 6))
@@ -115,13 +120,16 @@ Public Class WindowTests
             "click Elneto Software Add-Ins", "click Test Module", "click cmdChooseHotkey", "show",
             "set cboHotkey Q", "click OK", "show", "click OK",
             "click chkCtrl", "click chkAlt", "click OK", "show", "click OK",
-            "set cboHotkey F12", "click OK", "show",
+            "set cboHotkey F12", "click OK", "show", "click cmdChooseHotkey", "show", "click Cancel",
             "press Ctrl+Q", "press Ctrl+Alt+Q", "wait 600", "press Ctrl+Alt+Q", "quit")
         Assert.Contains("form: Choose Hotkey (frmChooseHotkey, modal)", Shown(output, 1))
         ' A bare letter, then a key already taken, are refused; F12 with Ctrl+Alt comes back to the panel.
         Assert.Contains("A letter alone cannot be a hotkey", Shown(output, 2))
         Assert.Contains("This hotkey is already in use", Shown(output, 3))
         Assert.Contains("label lblHotkey ""Ok Ctrl+Alt+F12""", Shown(output, 4))
+        ' Opened again, the dialog shows that hotkey: its modifiers are ticked before its key is chosen.
+        Assert.Contains("list cboHotkey ""F12""", Shown(output, 5))
+        Assert.Contains("check chkCtrl ""Ctrl"" checked", Shown(output, 5))
         ' Only the registered stroke reaches the module, once; it removes its hotkey then.
         Assert.Contains("pressed Ctrl+Q in Elneto Software Add-Ins" & vbLf, output.Replace(vbCr, ""))
         Assert.Equal(1, Regex.Matches(m_host.Log, "TestModule\tYSHotkeyAction\tCtrl\+Alt\+Q").Count)

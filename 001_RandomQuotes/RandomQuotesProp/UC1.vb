@@ -13,9 +13,9 @@ Public Class UC1
     Private m_host As Object
     Private m_dirty As Boolean
     Private m_loading As Boolean
-    Private WithEvents txtQuotesFile As New System.Windows.Forms.TextBox
-    Private WithEvents chkScanningEnabled As New System.Windows.Forms.CheckBox
-    Private WithEvents txtUserName As New System.Windows.Forms.TextBox
+    Private WithEvents txtQuotesFile As New System.Windows.Forms.TextBox With {.Name = "txtQuotesFile"}
+    Private WithEvents chkScanningEnabled As New System.Windows.Forms.CheckBox With {.Name = "chkScanningEnabled"}
+    Private WithEvents txtUserName As New System.Windows.Forms.TextBox With {.Name = "txtUserName"}
 
     Public Sub New()
         Dim lblQuotesFile As New System.Windows.Forms.Label With {.Text = "Quotes file:", .Location = New System.Drawing.Point(8, 12), .AutoSize = True}

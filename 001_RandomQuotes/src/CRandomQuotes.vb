@@ -317,7 +317,7 @@ ErrorHandler:
                                 bodyBefore = Left(theMail.RTFBody, bodyCount - 1)
                                 bodyAfter = Right(theMail.RTFBody, Len(theMail.RTFBody) - bodyCount + 1)
                                 lineNumber = 36
-                                theMail.RTFBody = bodyBefore & "\par" & rtfQuote & "\par" & bodyAfter
+                                theMail.RTFBody = bodyBefore & "\par" & vbCrLf & rtfQuote & "\par" & bodyAfter
                             Else
                                 'need position the quote below the original email but above the user's signature
                                 lineNumber = 38

@@ -147,8 +147,9 @@ ErrorHandler:
 
         WriteToLog("ElnetoGroup_GetImage", "Button path name: " & buttonFileName, "Engine")
 
-        ' Image.FromFile keeps the file open until the image is disposed.
-        Return System.Drawing.Image.FromFile(buttonFileName)
+        ' The file is read through the file system, which finds it as FileExists did, and the
+        ' image is made from its bytes.
+        Return System.Drawing.Image.FromStream(New IO.MemoryStream(My.Computer.FileSystem.ReadAllBytes(buttonFileName)))
 
 ErrorHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, vbOK, "ElnetoSoftware.GetImage")

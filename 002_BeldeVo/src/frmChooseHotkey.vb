@@ -50,7 +50,7 @@ Friend Class frmChooseHotkey
 		kcHotkey = New KeysConverter
 		' The combo text is parsed, not the selected item, so typed text goes through the same
 		' conversion.
-		keystrokeWanted.KeyCode = kcHotkey.ConvertFromString(cboHotkey.Text)
+		If cboHotkey.Text <> "" Then keystrokeWanted.KeyCode = kcHotkey.ConvertFromString(cboHotkey.Text)
 		
 		lblHotkey.Text = CYSUtil.YSUtil_GetHotkeyDisplayText(keystrokeWanted)
 		lblHotkey.Refresh()
@@ -86,7 +86,7 @@ Friend Class frmChooseHotkey
 		newHotkeyKeyStroke.Shift = chkShft.Checked
 		Dim kcHotkey As KeysConverter
 		kcHotkey = New KeysConverter
-		newHotkeyKeyStroke.KeyCode = kcHotkey.ConvertFromString(cboHotkey.Text)
+		If cboHotkey.Text <> "" Then newHotkeyKeyStroke.KeyCode = kcHotkey.ConvertFromString(cboHotkey.Text)
 		
 		'Validate that the user chose at least ctrl or shift or alt, not the letter alone.
 		If Not newHotkeyKeyStroke.Alt And Not newHotkeyKeyStroke.Ctrl And Not newHotkeyKeyStroke.Shift Then

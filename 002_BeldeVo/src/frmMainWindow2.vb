@@ -99,7 +99,12 @@ Friend Class frmMainWindow2
       Dim theProp As IModulePropAPI = GetNamedUIElement(theModuleRegistryName & "Prop")
       If Not theProp Is Nothing Then
         theProp.Enabled = False
-        grdModules.TextMatrix(grdModules.Row, 1) = False
+        ' The module's own row is cleared: its index in the list plus one, as Load fills the grid.
+        For moduleIndex As Integer = 0 To m_listOfAllModules.Count - 1
+          If SafeGetModule(moduleIndex).ModuleInstance.RegistryName = theModuleRegistryName Then
+            grdModules.TextMatrix(moduleIndex + 1, 1) = False
+          End If
+        Next
         result = True
       End If
       theProp = Nothing

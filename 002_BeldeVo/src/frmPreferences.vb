@@ -78,8 +78,8 @@ Private Function FindLastSlash(ByRef inString As String) As Integer
 	startPosition = 0
 	Do
         ' InStr is 1-based, so the search starts one character past the last match. For
-        ' "C:\Logs\x" the result is 8. It returns 0 when there is no "\" or an error occurs.
-        startPosition = InStr(startPosition + 1, inString, "\", CompareMethod.Binary)
+        ' "C:\Logs\x" the result is 8. It returns 0 when there is no path separator or an error occurs.
+        startPosition = InStr(startPosition + 1, inString, IO.Path.DirectorySeparatorChar, CompareMethod.Binary)
         If startPosition = 0 Then
             FindLastSlash = lastSlash
             Exit Function
@@ -144,9 +144,9 @@ Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As S
         ' gives the name "Logs", which has no dot, so the folder becomes "C:\Logs\" with the
         ' default name. "my.log" has no slash, so the default folder is used.
         sFilePath = Replace(txtLogFilePathName.Text, sLogFileName, "", 1, -1, CompareMethod.Text)
-        ' if path does not end in "\"
-        If Microsoft.VisualBasic.Right(sFilePath, 1) <> "\" Then
-            ' we will discard what the user entered except for the part after the last "\"
+        ' if path does not end in the path separator
+        If Microsoft.VisualBasic.Right(sFilePath, 1) <> IO.Path.DirectorySeparatorChar Then
+            ' we will discard what the user entered except for the part after the last separator
             lLastSlashIndex = FindLastSlash(sFilePath)
             If lLastSlashIndex = 0 Then
                 sFilePath = YSUtil_GetDefaultAppDataFolder()
@@ -154,7 +154,7 @@ Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As S
                 sLogFileName = Mid(sFilePath, lLastSlashIndex + 1)
                 ' if there is no "." in LogFileName.  Then they typed just the folder path.
                 If InStr(1, sLogFileName, ".", CompareMethod.Binary) = 0 Then
-                    sFilePath = sFilePath & "\"
+                    sFilePath = sFilePath & IO.Path.DirectorySeparatorChar
                     sLogFileName = "ElnetoSoftwareLog.txt"
                 Else
                     sFilePath = Mid(sFilePath, 1, lLastSlashIndex)

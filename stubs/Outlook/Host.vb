@@ -603,10 +603,12 @@ Friend Class HostSession
         Next
         For Each control In RibbonControls(window)
             Dim element = control.Value
+            Dim image = If(element.Attribute("getImage") IsNot Nothing, TryCast(Answer(control.Key, element, window, "image", Nothing), System.Drawing.Image), Nothing)
             Console.WriteLine("ribbon " & element.Name.LocalName & " " & CStr(element.Attribute("id")) &
                               ": label=""" & CStr(Answer(control.Key, element, window, "label", "")) & """" &
                               " visible=" & CStr(Answer(control.Key, element, window, "visible", True)) &
                               " enabled=" & CStr(Answer(control.Key, element, window, "enabled", True)) &
+                              If(element.Attribute("getImage") IsNot Nothing, " image=" & If(image IsNot Nothing, image.Width & "x" & image.Height, "none"), "") &
                               If(element.Attribute("tag") IsNot Nothing, " tag=" & CStr(element.Attribute("tag")), "") &
                               If(element.Attribute("onAction") IsNot Nothing, " onAction=" & CStr(element.Attribute("onAction")), ""))
         Next

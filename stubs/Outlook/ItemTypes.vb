@@ -260,8 +260,12 @@ Namespace Microsoft.Office.Interop.Outlook
             End Set
         End Property
 
-        ''' <summary>Raises ItemSend; unless cancelled, closes the item's window and sends it through the Outbox.</summary>
+        ''' <summary>
+        ''' Refuses a mail without recipients, as Outlook does; else raises ItemSend and, unless
+        ''' cancelled, closes the item's window and sends it through the Outbox.
+        ''' </summary>
         Public Sub Send()
+            If Recipients.Count = 0 Then Throw New System.Runtime.InteropServices.COMException("There must be at least one name in the To, Cc or Bcc box.")
             If Application.OnItemSend(Me) Then Exit Sub
             If Inspector IsNot Nothing Then Inspector.Close(OlInspectorClose.olDiscard)
             SenderName = Session.Accounts.Item(1).DisplayName
