@@ -13,26 +13,8 @@ Namespace C1.Win.C1Command
         Inherits TabControl
         Implements ISupportInitialize
 
-        Private m_tabsSpacing As Integer
-        Private m_tabTextAlignment As StringAlignment = StringAlignment.Center
-
         Public Property TabsSpacing As Integer
-            Get
-                Return m_tabsSpacing
-            End Get
-            Set(value As Integer)
-                m_tabsSpacing = value
-            End Set
-        End Property
-
-        Public Property TabTextAlignment As StringAlignment
-            Get
-                Return m_tabTextAlignment
-            End Get
-            Set(value As StringAlignment)
-                m_tabTextAlignment = value
-            End Set
-        End Property
+        Public Property TabTextAlignment As StringAlignment = StringAlignment.Center
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             SuspendLayout()
@@ -66,16 +48,7 @@ Namespace C1.Win.C1Command
         Inherits Component
         Implements ISupportInitialize
 
-        Private m_owner As Form
-
         Public Property Owner As Form
-            Get
-                Return m_owner
-            End Get
-            Set(value As Form)
-                m_owner = value
-            End Set
-        End Property
 
         ' There is nothing to defer while the designer sets the holder up.
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit

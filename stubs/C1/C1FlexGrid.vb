@@ -37,36 +37,9 @@ Namespace C1.Win.C1FlexGrid
     End Enum
 
     Public Class ColumnPickerInfo
-        Private m_searchMode As ColumnPickerSearchMode
-        Private m_showColumnMenuItem As Boolean = True
-        Private m_showToolButton As Boolean = True
-
         Public Property SearchMode As ColumnPickerSearchMode
-            Get
-                Return m_searchMode
-            End Get
-            Set(value As ColumnPickerSearchMode)
-                m_searchMode = value
-            End Set
-        End Property
-
-        Public Property ShowColumnMenuItem As Boolean
-            Get
-                Return m_showColumnMenuItem
-            End Get
-            Set(value As Boolean)
-                m_showColumnMenuItem = value
-            End Set
-        End Property
-
-        Public Property ShowToolButton As Boolean
-            Get
-                Return m_showToolButton
-            End Get
-            Set(value As Boolean)
-                m_showToolButton = value
-            End Set
-        End Property
+        Public Property ShowColumnMenuItem As Boolean = True
+        Public Property ShowToolButton As Boolean = True
     End Class
 
     ''' <summary>
@@ -214,18 +187,8 @@ Namespace C1.Win.C1FlexGrid.Classic
         Private m_styleInfo As String = ""
         Private m_columnPickerInfo As New ColumnPickerInfo
         Private m_allowUserResizing As AllowUserResizeSettings
-        Private m_explorerBar As ExplorerBarSettings
         Private m_gridLines As GridStyleSettings
         Private m_selectionMode As SelModeSettings
-        Private m_fixedCols As Integer = 1
-        Private m_focusRect As FocusRectEnum
-        Private m_gridColorFixed As Color = SystemColors.ControlDark
-        Private m_nodeClosedPicture As Image
-        Private m_nodeOpenPicture As Image
-        Private m_outlineCol As Integer
-        Private m_treeColor As Color = Color.DarkGray
-        Private m_useCompatibleTextRendering As Boolean
-        Private m_visualStyle As C1.Win.C1FlexGrid.VisualStyle
 
         ''' <summary>
         ''' Raised when the selected row (Row or RowSel) changes, by code or by the user.
@@ -943,94 +906,15 @@ Namespace C1.Win.C1FlexGrid.Classic
         End Property
 
         Public Property ExplorerBar As ExplorerBarSettings
-            Get
-                Return m_explorerBar
-            End Get
-            Set(value As ExplorerBarSettings)
-                m_explorerBar = value
-            End Set
-        End Property
-
-        Public Property FixedCols As Integer
-            Get
-                Return m_fixedCols
-            End Get
-            Set(value As Integer)
-                m_fixedCols = value
-            End Set
-        End Property
-
+        Public Property FixedCols As Integer = 1
         Public Property FocusRect As C1.Win.C1FlexGrid.FocusRectEnum
-            Get
-                Return m_focusRect
-            End Get
-            Set(value As C1.Win.C1FlexGrid.FocusRectEnum)
-                m_focusRect = value
-            End Set
-        End Property
-
-        Public Property GridColorFixed As Color
-            Get
-                Return m_gridColorFixed
-            End Get
-            Set(value As Color)
-                m_gridColorFixed = value
-            End Set
-        End Property
-
+        Public Property GridColorFixed As Color = SystemColors.ControlDark
         Public Property NodeClosedPicture As Image
-            Get
-                Return m_nodeClosedPicture
-            End Get
-            Set(value As Image)
-                m_nodeClosedPicture = value
-            End Set
-        End Property
-
         Public Property NodeOpenPicture As Image
-            Get
-                Return m_nodeOpenPicture
-            End Get
-            Set(value As Image)
-                m_nodeOpenPicture = value
-            End Set
-        End Property
-
         Public Property OutlineCol As Integer
-            Get
-                Return m_outlineCol
-            End Get
-            Set(value As Integer)
-                m_outlineCol = value
-            End Set
-        End Property
-
-        Public Property TreeColor As Color
-            Get
-                Return m_treeColor
-            End Get
-            Set(value As Color)
-                m_treeColor = value
-            End Set
-        End Property
-
+        Public Property TreeColor As Color = Color.DarkGray
         Public Property UseCompatibleTextRendering As Boolean
-            Get
-                Return m_useCompatibleTextRendering
-            End Get
-            Set(value As Boolean)
-                m_useCompatibleTextRendering = value
-            End Set
-        End Property
-
         Public Property VisualStyle As C1.Win.C1FlexGrid.VisualStyle
-            Get
-                Return m_visualStyle
-            End Get
-            Set(value As C1.Win.C1FlexGrid.VisualStyle)
-                m_visualStyle = value
-            End Set
-        End Property
 
 #End Region
 

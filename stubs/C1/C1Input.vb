@@ -18,16 +18,7 @@ Namespace C1.Win.C1Input
         Inherits Button
         Implements ISupportInitialize
 
-        Private m_visualStyleBaseStyle As VisualStyle
-
         Public Property VisualStyleBaseStyle As VisualStyle
-            Get
-                Return m_visualStyleBaseStyle
-            End Get
-            Set(value As VisualStyle)
-                m_visualStyleBaseStyle = value
-            End Set
-        End Property
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             SuspendLayout()
@@ -44,11 +35,6 @@ Namespace C1.Win.C1Input
     Public Class C1TextBox
         Inherits TextBox
         Implements ISupportInitialize
-
-        Private m_visualStyle As VisualStyle
-        Private m_visualStyleBaseStyle As VisualStyle
-        Private m_borderColor As Color = SystemColors.WindowFrame
-        Private m_disabledForeColor As Color = SystemColors.GrayText
 
         ''' <summary>
         ''' The text; set to Nothing it is empty.
@@ -67,40 +53,9 @@ Namespace C1.Win.C1Input
         End Property
 
         Public Property VisualStyle As VisualStyle
-            Get
-                Return m_visualStyle
-            End Get
-            Set(value As VisualStyle)
-                m_visualStyle = value
-            End Set
-        End Property
-
         Public Property VisualStyleBaseStyle As VisualStyle
-            Get
-                Return m_visualStyleBaseStyle
-            End Get
-            Set(value As VisualStyle)
-                m_visualStyleBaseStyle = value
-            End Set
-        End Property
-
-        Public Property BorderColor As Color
-            Get
-                Return m_borderColor
-            End Get
-            Set(value As Color)
-                m_borderColor = value
-            End Set
-        End Property
-
-        Public Property DisabledForeColor As Color
-            Get
-                Return m_disabledForeColor
-            End Get
-            Set(value As Color)
-                m_disabledForeColor = value
-            End Set
-        End Property
+        Public Property BorderColor As Color = SystemColors.WindowFrame
+        Public Property DisabledForeColor As Color = SystemColors.GrayText
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             SuspendLayout()

@@ -176,19 +176,26 @@ Friend Class HostSession
         Next
     End Sub
 
-    Private Function AllItems() As List(Of Outlook.OutlookItem)
-        Dim result As New List(Of Outlook.OutlookItem)
+    ''' <summary>Every folder of the session, each before its subfolders.</summary>
+    Private Iterator Function AllFolders() As IEnumerable(Of Outlook.MAPIFolder)
         Dim folders As New Stack(Of Outlook.MAPIFolder)
         For Each root As Outlook.MAPIFolder In m_app.Session.Folders.All
             folders.Push(root)
         Next
         While folders.Count > 0
             Dim folder = folders.Pop()
-            result.AddRange(folder.Items.All)
+            Yield folder
             For Each child As Outlook.MAPIFolder In folder.Folders.All
                 folders.Push(child)
             Next
         End While
+    End Function
+
+    Private Function AllItems() As List(Of Outlook.OutlookItem)
+        Dim result As New List(Of Outlook.OutlookItem)
+        For Each folder In AllFolders()
+            result.AddRange(folder.Items.All)
+        Next
         For i As Integer = 1 To m_app.Inspectors.Count
             Dim item As Outlook.OutlookItem = m_app.Inspectors.Item(i).CurrentItem
             If Not result.Contains(item) Then result.Add(item)
@@ -551,22 +558,14 @@ Friend Class HostSession
     Private Function FindFolder(text As String, ByRef rest As String) As Outlook.MAPIFolder
         Dim best As Outlook.MAPIFolder = Nothing
         Dim bestLength As Integer = -1
-        Dim folders As New Stack(Of Outlook.MAPIFolder)
-        For Each root As Outlook.MAPIFolder In m_app.Session.Folders.All
-            folders.Push(root)
-        Next
-        While folders.Count > 0
-            Dim folder = folders.Pop()
+        For Each folder In AllFolders()
             For Each name As String In {folder.Name, folder.FolderPath}
                 If name.Length > bestLength AndAlso text.StartsWith(name, StringComparison.OrdinalIgnoreCase) AndAlso (text.Length = name.Length OrElse text(name.Length) = " "c) Then
                     best = folder
                     bestLength = name.Length
                 End If
             Next
-            For Each child As Outlook.MAPIFolder In folder.Folders.All
-                folders.Push(child)
-            Next
-        End While
+        Next
         If best Is Nothing Then Throw New ArgumentException("no folder " & text)
         rest = text.Substring(bestLength).Trim()
         Return best
