@@ -41,12 +41,17 @@ Public Class ModuleApiTests
             "explorer overridebuttonexplorer 7|Reply to A&ll" & vbLf &
             "explorer overridebuttonexplorer 5|&Reply" & vbLf &
             "inspector addbuttoninspector 3|Test Inspector Button" & vbLf &
+            "inspector addbuttoninspector 4|Second Inspector Button" & vbLf &
+            "button3 removebuttoninspector Test Inspector Button" & vbLf &
             "button5 cancel" & vbLf & "menu5 removemenuexplorer &Reply" & vbLf,
             "deliver Inbox Mail one", "click Test Explorer Button", "click Reply", "show", "wait 300",
             "click Reply to All", "show", "wait 300", "click Actions > Reply", "show", "close", "click Actions > Reply", "close", "new mail",
-            "wait 300", "click Test Inspector Button", "quit")
+            "wait 300", "click Test Inspector Button", "click Test Inspector Button", "quit")
         Assert.Equal(1, Logged("YSButtonAction", "button 1"))
+        ' The module's ribbon button reaches its first entry; removed by its tooltip, that entry
+        ' leaves the click to the next one.
         Assert.Equal(1, Logged("YSButtonAction", "button 3"))
+        Assert.Equal(1, Logged("YSButtonAction", "button 4"))
         ' A click reaches each element whose tooltip starts the control's: Reply also gets the
         ' Reply to All click, and its CancelDefault stops both built-in actions.
         Assert.Equal(2, Logged("YSButtonAction", "button 5"))
@@ -150,6 +155,22 @@ Public Class ModuleApiTests
         ' poll finds the mail again: both are dropped.
         Assert.Contains("Duplicate event detected for 'New one'", m_log)
         Assert.Contains("Email has not been Queued: ; Subject: 'New one'", m_log)
+    End Sub
+
+    <Fact>
+    Public Sub SharedMailboxPollTakesEachItemOfItsWindowOnTheChosenTime()
+        ' With UseReceivedTime off the poll goes by the time an item was last changed: a mail
+        ' received earlier and changed now is found, though a mail changed "later" comes first.
+        Dim host As New HostRun()
+        host.SaveSetting("ElnetoSoftware", "SharedMailboxInterval", "1")
+        host.SaveSetting("ElnetoSoftware", "UseReceivedTime", "False")
+        RunWithModule(host,
+            "explorer subscribe olFolderMappedEmailReceived|Inbox" & vbLf &
+            "itemevent queue Processing" & vbLf & "itemevent queue Done|Sent" & vbLf,
+            "wait 1500", "deliver Inbox Future one", "deliver Inbox Old one",
+            "open Inbox 1", "set LastModificationTime 2099-01-01", "close", "wait 4000",
+            "open Inbox 2", "set subject Changed one", "close save", "wait 3500", "quit")
+        Assert.Equal(1, Logged("YSItemEvent", Selector(EventSelectorType.olFolderMappedEmailReceived) & " 'Changed one'"))
     End Sub
 
 End Class

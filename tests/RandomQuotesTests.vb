@@ -45,7 +45,7 @@ Public Class RandomQuotesTests
     <Fact>
     Public Sub SendingANewMailAddsAQuoteInItsFormatButNotToAReply()
         Dim host As New HostRun()
-        host.SaveSetting("RandomQuotes", "QuotesFile", QuotesFile("Alpha one", "", "Beta two"))
+        host.SaveSetting("RandomQuotes", "QuotesFile", QuotesFile("Alpha one", "", "Beta {two}", "C:\three"))
         host.SaveSetting("RandomQuotes", "ScanningEnabled", "1")
         Dim output As String = host.Run(
             "new mail", "wait 500", "set subject H", "set to a@example.com", "set format html", "set html <html><body>Hi</body></html>", "send",
@@ -56,13 +56,14 @@ Public Class RandomQuotesTests
             "open Sent Items 1", "show", "close", "open Sent Items 2", "show", "close", "open Sent Items 3", "show", "close",
             "open Sent Items 4", "show", "close", "open Sent Items 5", "show", "close", "quit")
         Dim shown() As String = output.Split({"> show"}, StringSplitOptions.None)
-        Dim quote As String = "(Alpha one|Beta two)"
-        Assert.Matches("html: <html><body>Hi<br><br><pre>" & quote & "\r?\n</pre></Body></html>", shown(1))
-        Assert.Matches("rtf: \{\\rtf1 Hi\\par\r?\n" & quote & "\r?\n\\par\}", shown(2))
-        Assert.Matches("text: Hi\r?\n\r?\n" & quote, shown(3))
-        Assert.Matches("text: Hi\r?\n" & quote & "\r?\n\r?\n\r?\n-----Original Message", shown(4))
+        ' The quotes are taken in turn; in RTF, braces and backslashes are escaped and each line
+        ' of the quote is a paragraph.
+        Assert.Matches("html: <html><body>Hi<br><br><pre>Alpha one\r?\n</pre></Body></html>", shown(1))
+        Assert.Matches("rtf: \{\\rtf1 Hi\\par\r?\nBeta \\\{two\\\}\\par\r?\nC:\\\\three\\par\r?\n\\par\}", shown(2))
+        Assert.Matches("text: Hi\r?\n\r?\nAlpha one", shown(3))
+        Assert.Matches("text: Hi\r?\nBeta \{two\}\r?\nC:\\three\r?\n\r?\n\r?\n-----Original Message", shown(4))
         Assert.Contains("subject: RE: Question", shown(5))
-        Assert.DoesNotMatch(quote, shown(5))
+        Assert.DoesNotMatch("Alpha one|Beta", shown(5))
     End Sub
 
     <Fact>

@@ -41,8 +41,11 @@ Public Class TutisTests
     <Fact>
     Public Sub ModuleTurnedOnAgainIsCheckedByTutisAgain()
         Dim host As New HostRun(withTutis:=True)
+        ' The last update check is older than the interval (90 days): the start checks again.
+        host.SaveSetting("ElnetoSoftware", "LastUpdateCheck", CStr(Date.Today.AddDays(-100)))
         WaitUntilNoTutisRuns()
-        host.Run("wait 5000", "click Elneto Software Add-Ins", "click Random Quotes > On/Off", "wait 3000", "quit")
+        Dim output As String = host.Run("wait 5000", "click Elneto Software Add-Ins", "click Random Quotes > On/Off", "wait 3000", "quit")
+        Assert.Contains("No update found for: BeldeVo", output)
         Dim log As String = host.Log
         Dim enabled As Integer = log.IndexOf("YSEnableModule" & vbTab & "Loaded Random Quotes")
         Assert.InRange(log.IndexOf("Successfully disabled module RandomQuotes"), 0, enabled)

@@ -303,7 +303,9 @@ ErrorHandler:
                         lineNumber = 30
                         Dim rtfQuote As String
 
-                        rtfQuote = quote
+                        ' RTF reads "\", "{" and "}" as markup and a plain line break as nothing, so
+                        ' they are escaped and each line of the quote ends its paragraph.
+                        rtfQuote = Replace(Replace(Replace(Replace(quote, "\", "\\"), "{", "\{"), "}", "\}"), vbCrLf, "\par" & vbCrLf)
                         If (formatName = "RTF") Then
                             lineNumber = 34
                             rtfBody = theMail.RTFBody
@@ -410,12 +412,14 @@ ErrorHandler:
 
         lineNumber = 6
         ' Skip the lines of quotes already used. If the file ends before the saved index is
-        ' reached, the index goes back to 1.
+        ' reached, the index goes back to 1 and reading starts again from the top.
         If (bookmarkIndex > 1) Then
             For i As Integer = 1 To bookmarkIndex - 1
                 Dim content As String = textStream.ReadLine
                 If (textStream.EndOfStream) Then
                     bookmarkIndex = 1
+                    textStream.BaseStream.Position = 0
+                    textStream.DiscardBufferedData()
                     Exit For
                 End If
             Next

@@ -421,11 +421,10 @@ L0:
                             log.SaveMessage("Engine", "Subscription.FillItemsToBeProcessed", "Added " & strType, False)
                             m_itemsToBeProcessed.Add(olItem)
                         Else
-                            ' Scanning stops at the first item newer than the cutoff, and another
-                            ' pass is flagged. Later items in this result wait for a later run.
+                            ' An item newer than the cutoff flags another pass; the result is in
+                            ' no order, so the items after it are still examined.
                             m_checkSubscriptionsAgain = True
                             olItem = Nothing
-                            Exit For
                         End If
                     End If
                 ' Item types not listed here, or under "MailItem" above, are skipped silently.
@@ -437,7 +436,6 @@ L0:
                         Else
                             m_checkSubscriptionsAgain = True
                             olItem = Nothing
-                            Exit For
                         End If
                     End If
             End Select
@@ -528,7 +526,8 @@ L2:
         ' This setting is read from the shared "ElnetoSoftware" section, not the subscriber's
         ' own section, so it applies to every subscriber. It defaults to True. A stored value that
         ' CBool cannot parse raises an error and ends up at L0.
-        If CBool(GetSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "UseReceivedTime", CStr(True))) = True Then
+        Dim useReceivedTime As Boolean = CBool(GetSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "UseReceivedTime", CStr(True)))
+        If useReceivedTime = True Then
             ' The same minute-level rounding applies here. The loop below narrows it with exact
             ' times.
             criteria2 = "[ReceivedTime] >= '" & Format(lastReceivedTime, "ddddd h:mm tt") & "'"
@@ -548,19 +547,18 @@ L2:
             ' Only mail items are collected here. Every other item type returned by Restrict is
             ' skipped.
             If CYSUtil.OutlookTypeName(olItem) = "MailItem" Then
-                ' Both bounds are tested against ReceivedTime whichever field was used in the
-                ' Restrict filter above.
-                If olItem.ReceivedTime >= lastReceivedTime Then
-                    If olItem.ReceivedTime <= cutoffTime Then
+                ' Both bounds are tested against the field used in the Restrict filter above.
+                Dim itemTime As Date = If(useReceivedTime, olItem.ReceivedTime, olItem.LastModificationTime)
+                If itemTime >= lastReceivedTime Then
+                    If itemTime <= cutoffTime Then
                         log.SaveMessage("Engine", "Subscription.FillItemsToBeProcessed", "Added it", False)
                         m_itemsToBeProcessed.Add(olItem)
                     Else
-                        ' Scanning of this folder stops at the first item past the cutoff, and the
-                        ' flag asks for another pass. Items after it in the Restrict result are
-                        ' not examined in this run.
+                        ' An item past the cutoff makes the flag ask for another pass. The
+                        ' Restrict result is in no order, so the items after it are still
+                        ' examined in this run.
                         m_checkSubscriptionsAgain = True
                         olItem = Nothing
-                        Exit For
                     End If
                 End If
             End If

@@ -195,6 +195,7 @@ BarfGracefully:
         WriteToLog("StartTutis", "File Location: " + file)
         If Not My.Computer.FileSystem.FileExists(file) Then
             YSUtil_MsgBox("Error occurred.  Could not find Tutis.exe in the installation package.")
+            Exit Function
         End If
 
         Dim pl As New CProcessList
@@ -222,6 +223,7 @@ BarfGracefully:
                 Exit Function
             End If
 
+            p.Dispose()
             WriteToLog("StartTutis", "Tutis started normally")
         End If
         Exit Function

@@ -466,7 +466,7 @@ L0:
             z_explorer10 = Explorer
             explorerSlot = 10
         Else
-            z_explorer1 = Explorer
+            z_explorer10 = Explorer
             explorerSlot = 10
             WriteToLog("NewExplorer", "Error occurred: Reason: Explorer 10 had to be reused", "Engine")
         End If
@@ -497,7 +497,7 @@ L0:
         End If
 
         If Err.Number Then
-            WriteToLog("Error occurred (low priority).  Reason: " & Err.Description, "ElnetoSoftware.ExplorerClose", "Engine")
+            WriteToLog("ElnetoSoftware.ExplorerClose", "Error occurred (low priority).  Reason: " & Err.Description, "Engine")
         End If
 
     End Sub
@@ -651,7 +651,7 @@ L0:
             For x = 1 To subMenu.Controls.Count
                 iLine = 16
                 If lParentId Then
-                    If subMenu.Id = lParentId Then
+                    If subMenu.Controls(x).Id = lParentId Then
                         AddMenuExplorer = CType(subMenu.Controls(x), Office.CommandBarButton)
                         Exit For
                     End If

@@ -101,7 +101,7 @@ ErrHandler:
 
     ''' <summary>
     ''' Takes the module's entries off the explorer menu list, so their menus no longer reach it:
-    ''' with a tooltip only the last entry of the module, without one every entry. The built-in
+    ''' with a tooltip only the module's entry with that tooltip, without one every entry. The built-in
     ''' controls they override stay.
     ''' </summary>
     Private Function RemoveMenuExplorer(ByRef theModuleName As String, Optional ByRef withToolTipText As String = "") As Integer
@@ -109,7 +109,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim iPos As Integer
         For iPos = m_listOfExplorerMenus.Count - 1 To 0 Step -1
-            If CType(m_listOfExplorerMenus.Item(iPos), CUIElement).YSModuleAPI.RegistryName = theModuleName Then
+            If CType(m_listOfExplorerMenus.Item(iPos), CUIElement).YSModuleAPI.RegistryName = theModuleName AndAlso (withToolTipText = "" OrElse CType(m_listOfExplorerMenus.Item(iPos), CUIElement).Tooltip = withToolTipText) Then
                 m_listOfExplorerMenus.RemoveAt(iPos)
                 If withToolTipText <> "" Then Exit For
             End If

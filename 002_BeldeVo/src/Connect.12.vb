@@ -636,8 +636,8 @@ EH:
     End Function
 
     ''' <summary>
-    ''' Removes a module's buttons from every open inspector. With a tooltip it handles one list
-    ''' entry and stops. Without one it handles every entry of the module.
+    ''' Removes a module's buttons from every open inspector. With a tooltip it handles the list
+    ''' entry with that tooltip and stops. Without one it handles every entry of the module.
     ''' </summary>
     Private Function RemoveButtonInspector(ByVal theModuleName As String, Optional ByVal withToolTipText As String = "") As Integer
         Dim returnValue As Integer = -1
@@ -656,7 +656,7 @@ EH:
 
             Dim ysModuleAPI As IModuleAPI = udtUIElement.YSModuleAPI
             lineNumber = 10
-            If ysModuleAPI.RegistryName = theModuleName Then
+            If ysModuleAPI.RegistryName = theModuleName AndAlso (withToolTipText = "" OrElse udtUIElement.Tooltip = withToolTipText) Then
 
                 If Not (withToolTipText = "") Then
                     RemoveToolbarButtonInspectors(withToolTipText)

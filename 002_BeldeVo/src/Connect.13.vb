@@ -402,10 +402,10 @@ removeMenuInspector_error:
         ' The list is zero-based and walked downward because RemoveAt runs inside the loop.
         For indx = m_listOfInspectorMenus.Count - 1 To 0 Step -1
             elem = m_listOfInspectorMenus.Item(indx)
-            If elem.YSModuleAPI.RegistryName = theModuleName Then
-                ' With a tooltip, only one entry is removed and the loop ends. Without one, every
-                ' entry of the module is removed and each tooltip's menu is cleared from all open
-                ' inspectors.
+            If elem.YSModuleAPI.RegistryName = theModuleName AndAlso (withToolTipText = "" OrElse elem.Tooltip = withToolTipText) Then
+                ' With a tooltip, only the entry with that tooltip is removed and the loop ends.
+                ' Without one, every entry of the module is removed and each tooltip's menu is
+                ' cleared from all open inspectors.
                 If withToolTipText <> "" Then
                     RemoveCommandBarMenuInspectors(withToolTipText)
                     m_listOfInspectorMenus.RemoveAt(indx)

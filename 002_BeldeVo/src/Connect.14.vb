@@ -144,6 +144,8 @@ Partial Public Class Connect
 ' caller gets the empty string set at the start.
 ErrorHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(currentLine) & ".  Reason: " & Err.Description, , "ElnetoSoftware.AddContextMenus")
+        ' A read that failed left its file open; closing a number that is not open does nothing.
+        FileClose(file)
 
     End Function
 

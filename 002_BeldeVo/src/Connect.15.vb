@@ -373,9 +373,9 @@ Partial Public Class Connect
 
             Dim xx As Microsoft.Office.Interop.Outlook.Inspector
             ' The active inspector is read only to log the item type. Without an active inspector,
-            ' CurrentItem raises and the handler returns an empty string.
+            ' there is no item, and the type is logged as "Nothing".
             xx = m_olApp.ActiveInspector
-            Dim itm As Object = xx.CurrentItem
+            Dim itm As Object = If(xx Is Nothing, Nothing, xx.CurrentItem)
             WriteToLog("GetCustomUI", "Inspector Type: " & OutlookTypeName(itm), "Engine")
 
             ' Both COM references are released right away so the add-in does not keep the item or

@@ -324,6 +324,7 @@ ErrorHandler:
                     WriteToLog("ElnetoGroup_ButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
                     WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theModuleRecord.ElementIndex, "Engine")
                     YSModuleAPI.YSButtonAction(theModuleRecord.ElementIndex, myValue)
+                    Exit For
                 Else
                     WriteToLog("ElnetoGroup_ButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
                     WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theModuleRecord.ElementIndex, "Engine")

@@ -128,9 +128,9 @@ ErrorHandler:
 
         On Error GoTo ErrorHandler
 
-        ' -1 is what the error handler returns, and -2 means the folder ID could not be resolved
-        ' to a folder.
-        YSSubscribeToItemEvent = -1
+        ' -1 is returned on an error or when a folder could not be mapped, and -2 when the folder ID
+        ' could not be resolved to a folder.
+        YSSubscribeToItemEvent = 0
         Dim theSubscription As CSubscription = Nothing
         Dim theOutlookFolder As Outlook.MAPIFolder = Nothing
         Dim theModuleAlreadySubscribed As Boolean = False
@@ -364,12 +364,12 @@ ErrorHandler:
 
         theSubscription = Nothing
 
-        Return 0
+        Return YSSubscribeToItemEvent
 
 ErrorHandler:
         YSUtil_MsgBox("Error occurred at line " & errorLine & ".  Reason: " & Err.Description, , _
                       "ElnetoSoftware.SubscribeToEvent (" & TheRegKey & ")")
-        Return YSSubscribeToItemEvent
+        Return -1
 
     End Function
 
@@ -556,6 +556,7 @@ ErrorHandler:
         Else
             YSUtil_MsgBox("Error occurred.  Too many shared mailbox folders selected.", , _
                           "ElnetoSoftwareMapFolder")
+            Return False
         End If
 
         theRDOFolder = Nothing

@@ -49,6 +49,7 @@ Partial Public Class Connect
                 ' The parent's path is built first and the child is appended after it, so the
                 ' result reads root-first, e.g. "Root\Inbox\Sub".
                 strBogus = YSFolderPath(objParent.Parent) 'the recursive call
+                If strBogus Is Nothing Then Exit Function
                 strPath = strBogus & "\" & ElnetoShared.CYSUtil.YSUtil_NormalizePath(olFolderItem.Name, "-")
             Else 'we must be at the root level, so recursion is over--note that even if a root folder is a slash or other folder delimiter, it gets chomped up in the normalization
                 strPath = ElnetoShared.CYSUtil.YSUtil_NormalizePath(olFolderItem.Name, "-")
@@ -103,7 +104,7 @@ ErrHandler:
         Return 0
 
 LocalError:
-        WriteToLog("Error occurred.  Reason: " & Err.Description, CStr(0), "ElnetoSoftware.DeleteFromOutlookFolder")
+        WriteToLog("ElnetoSoftware.DeleteFromOutlookFolder", "Error occurred.  Reason: " & Err.Description)
         Err.Clear()
         fldrItems = Nothing
     End Function

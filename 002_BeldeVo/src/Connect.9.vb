@@ -83,6 +83,9 @@ LocalErrorHandler:
 
     Private Sub m_olApp_Quit() Handles m_olApp.Quit
         On Error Resume Next
+        ' Whether shutdown had already begun (Cleanup and OnBeginShutdown set the flag) is kept for
+        ' the test below.
+        Dim alreadyShuttingDown As Boolean = m_shuttingDown
         ' Set before anything else so that code still running during exit can see shutdown has
         ' started.
         m_shuttingDown = True
@@ -99,7 +102,7 @@ LocalErrorHandler:
         End If
 
         If Not m_fastShutdownSupported Then
-            If Not m_shuttingDown Then
+            If Not alreadyShuttingDown Then
                 WriteToLog("OnQuit", "Calling Cleanup", "Engine")
                 Cleanup()
                 Exit Sub

@@ -552,7 +552,7 @@ L0:
         Exit Sub
 L0:
         ' On error, the remaining subscribers are skipped for this event.
-        Call YSUtil_MsgBox("Error occurred at line " & i & ". Class = " & olItem.Class.ToString & " Reason: " & Err.Description, _
+        Call YSUtil_MsgBox("Error occurred at line " & i & ". Class = " & OutlookTypeName(olItem) & " Reason: " & Err.Description, _
                            , _
                            "TimerEvent.ProcessEvent (" & moduleName & ")")
 
@@ -579,11 +579,12 @@ L0:
             Exit Function
         End If
 
-        ' This hash has no received time in it. For mail items it does not match the hash
-        ' ProcessEvent stores when queuing.
+        ' The hash is made as ProcessEvent makes it when queuing, with the received time for mail
+        ' items.
         Dim emailGUID As Guid = YSUtil_GetMD5FromStringConvertToGUID(currentModuleName + _
                                                                      currentFolderEntryId + _
                                                                        currentItem.subject + _
+                                                                       If(OutlookTypeName(currentItem) = "MailItem", currentItem.ReceivedTime.ToString, "") + _
                                                                        currentItem.EntryId)
 
 

@@ -81,8 +81,8 @@ Friend Module Global_Renamed
     Public m_HasVolLicx As Boolean
     Public m_licenseModuleInitialized As Boolean
 
-    Private Declare Ansi Function GetModuleHandle Lib "kernel32" Alias "GetModuleHandleA" (ByVal lpModuleName As String) As Integer
-    Private Declare Ansi Function GetModuleFileName Lib "kernel32" Alias "GetModuleFileNameA" (ByVal hModule As Integer, ByVal lpFileName As String, ByVal nSize As Integer) As Integer
+    Private Declare Ansi Function GetModuleHandle Lib "kernel32" Alias "GetModuleHandleA" (ByVal lpModuleName As String) As IntPtr
+    Private Declare Ansi Function GetModuleFileName Lib "kernel32" Alias "GetModuleFileNameA" (ByVal hModule As IntPtr, ByVal lpFileName As String, ByVal nSize As Integer) As Integer
     Private Declare Ansi Function FileTimeToSystemTime Lib "kernel32" (ByRef lpFileTime As FILETIME, ByRef lpSystemTime As SYSTEMTIME) As Integer
     Private Declare Ansi Function SystemTimeToFileTime Lib "kernel32" (ByRef lpSystemTime As SYSTEMTIME, ByRef lpFileTime As FILETIME) As Integer
     Private Declare Ansi Function LocalFileTimeToFileTime Lib "kernel32" (ByRef lpLocalFileTime As FILETIME, ByRef lpFileTime As FILETIME) As Integer
@@ -120,7 +120,7 @@ Friend Module Global_Renamed
         If m_exeName = "" Then
             Dim lpFileName As String
             Dim nbrCharacters As Integer
-            Dim hModule As Integer
+            Dim hModule As IntPtr
             Dim lpModuleName As String
 
             lpModuleName = "Outlook.exe" ' Interesting fact: On Windows 7, BackStage View calls itself Outlook.exe but has a process name of outlook.exe.disolve

@@ -330,7 +330,7 @@ _errH:
             If rdoAccount.AccountType = Redemption.rdoAccountType.atPOP3 Then
                 rdoPOP3Account = rdoAccount
                 Call WriteToLog(title:="MachineInformation",
-                                msg:="Account POP3 Server: " & rdoPOP3Account.SMTP_Server)
+                                msg:="Account POP3 Server: " & rdoPOP3Account.POP3_Server)
                 Call WriteToLog(title:="MachineInformation",
                                 msg:="Account POP3 Name: " & rdoPOP3Account.UserName)
                 Call WriteToLog(title:="MachineInformation",

@@ -74,9 +74,9 @@ Friend Module Supplement
     End Sub
 
     ''' <summary>
-    ''' The result is True only on the run that finds "Never" stored. The very first run stores
-    ''' "Never" and returns False, so it never triggers a check. Any error shows a message box and
-    ''' returns whatever was set by then.
+    ''' The result is True on the run that finds "Never" stored and on a run once the interval has
+    ''' passed. The very first run stores "Never" and returns False, so it never triggers a check.
+    ''' Any error shows a message box and returns whatever was set by then.
     ''' </summary>
     Public Function AutoUpdateCheckWanted() As Boolean
         Dim lastCheck As String
@@ -120,8 +120,9 @@ Friend Module Supplement
             Exit Function
         End If
 
-        ' Renewing the stamp restarts the interval from today.
+        ' Renewing the stamp restarts the interval from today, and the check is due now.
         SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "LastUpdateCheck", CStr(Date.Today))
+        AutoUpdateCheckWanted = True
 
         Exit Function
 
@@ -200,7 +201,7 @@ Error_h:
 
 ' Errors are logged rather than shown, and the result stays Nothing.
 FinalError_h:
-        WriteToLog("Error occurred (hi priority).  Reason: " & Err.Description, "ElnetoSoftware.FindExplorerToolbar")
+        WriteToLog("ElnetoSoftware.FindExplorerToolbar", "Error occurred (hi priority).  Reason: " & Err.Description)
         Err.Clear()
         Exit Function
     End Function
@@ -568,7 +569,7 @@ Error_h:
         Exit Function
 
 Error_h:
-        WriteToLog("Error occurred at line " & CStr(lineNo) & " (" & fileName & ").  Reason: " & Err.Description, "ElnetoSoftware.PasteButtonFace")
+        WriteToLog("ElnetoSoftware.PasteButtonFace", "Error occurred at line " & CStr(lineNo) & " (" & fileName & ").  Reason: " & Err.Description)
         Exit Function
     End Function
 

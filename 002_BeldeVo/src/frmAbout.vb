@@ -69,7 +69,7 @@ Partial Friend Class frmAbout
 
 
     Private Sub lblKBLink_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lblKBLink.LinkClicked
-        ShellExecute(Me.Handle.ToInt32(), "OPEN", "https://www.ElnetoSoftware.com/KB", "", "", 0)
+        ShellExecute(Me.Handle.ToInt32(), "OPEN", "https://www.ElnetoSoftware.com/KB", "", "", 1)
     End Sub
 
     Private Sub txtUpdateFrequencyInDays_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles txtUpdateFrequencyInDays.Validating
@@ -108,7 +108,7 @@ UICheckNowError:
 
     Private Sub cmdPrivacyPolicy_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles cmdPrivacyPolicy.Click
 
-        ShellExecute(Me.Handle.ToInt32(), "OPEN", "https://www.ElnetoSoftware.com/Outlook/Privacy.asp", "", "", 0)
+        ShellExecute(Me.Handle.ToInt32(), "OPEN", "https://www.ElnetoSoftware.com/Outlook/Privacy.asp", "", "", 1)
     End Sub
 
     Private Function IsOnline() As Boolean
@@ -118,7 +118,7 @@ UICheckNowError:
     End Function
 
     Private Sub cmdViewReadMe_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdViewReadMe.Click
-        ShellExecute(Me.Handle.ToInt32(), "OPEN", My.Application.Info.DirectoryPath & "\Help\ReadMe.rtf", "", "", 0)
+        ShellExecute(Me.Handle.ToInt32(), "OPEN", My.Application.Info.DirectoryPath & "\Help\ReadMe.rtf", "", "", 1)
 
     End Sub
 

@@ -228,7 +228,7 @@ Partial Class frmMainWindow2
         '
         'frmMainWindow2
         '
-        Me.AcceptButton = Me.cmdCancel
+        Me.AcceptButton = Me.cmdOk
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
         Me.AutoSize = True

@@ -143,7 +143,7 @@ Friend Class frmMainWindow2
       ' Help\Mail Tools.pdf under the program folder.
       Dim helpFilePath As String = My.Application.Info.DirectoryPath & "\Help\" & theFriendlyName & ".pdf"
       WriteToLog("cmdHelp", "Loading " & helpFilePath, "Engine")
-      Dim Ret As Integer = ShellExecute(0, "Open", helpFilePath, "", "", 0)
+      Dim Ret As Integer = ShellExecute(0, "Open", helpFilePath, "", "", 1)
     Catch
       CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware.cmdHelp_Click")
     End Try
@@ -320,7 +320,7 @@ Friend Class frmMainWindow2
         ' choice.
         theLastModule = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "LastModuleDisplay")
         If theLastModule = "" Then
-          theCurModule = m_listOfAllModules(0)
+          theCurModule = SafeGetModule(0)
           If Not theCurModule Is Nothing Then
             theLastModule = theCurModule.ModuleInstance.RegistryName
             SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "LastModuleDisplay", theLastModule)
@@ -701,7 +701,7 @@ Friend Class frmMainWindow2
   Private Function SafeGetModule(ByRef moduleIndex As Integer) As CModuleRecord
     Try
       SafeGetModule = Nothing
-      If (moduleIndex >= 0) And (moduleIndex <= m_listOfAllModules.Count) Then
+      If (moduleIndex >= 0) And (moduleIndex < m_listOfAllModules.Count) Then
         SafeGetModule = m_listOfAllModules(moduleIndex)
       End If
     Catch
@@ -752,12 +752,12 @@ Friend Class frmMainWindow2
   '*************************************************************************************
   Private Sub LoadHelpText()
     m_helpTexts = New Dictionary(Of String, String)
-    m_helpTexts.Add(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 60), Me.grdModules.Name)
-    m_helpTexts.Add(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 61), Me.cmdAbout.Name)
-    m_helpTexts.Add(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 62), Me.cmdPrefs.Name)
-    m_helpTexts.Add(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 63), Me.cmdOk.Name)
-    m_helpTexts.Add(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 64), Me.cmdApply.Name)
-    m_helpTexts.Add(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 65), Me.cmdCancel.Name)
+    m_helpTexts.Add(Me.grdModules.Name, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 60))
+    m_helpTexts.Add(Me.cmdAbout.Name, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 61))
+    m_helpTexts.Add(Me.cmdPrefs.Name, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 62))
+    m_helpTexts.Add(Me.cmdOk.Name, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 63))
+    m_helpTexts.Add(Me.cmdApply.Name, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 64))
+    m_helpTexts.Add(Me.cmdCancel.Name, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 65))
   End Sub
 
   ' - Display help text in window UI.

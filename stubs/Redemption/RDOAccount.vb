@@ -112,7 +112,7 @@ Namespace Redemption
             MyBase.New(session, theAccount, rdoAccountType.atPOP3)
         End Sub
 
-        Public ReadOnly Property SMTP_Server As String
+        Public ReadOnly Property POP3_Server As String
             Get
                 Return ""
             End Get
