@@ -64,9 +64,14 @@ Public Class TutisTests
         Assert.DoesNotContain("Loaded Random Quotes", host.Log)
     End Sub
 
+    ' The check runs at the first show of each start, also after the module was turned on again
+    ' (the log is written anew at each start).
     <Fact>
     Public Sub InProcessCheckAtTheMainWindowsFirstShowRefuses()
         Dim host As New HostRun()
+        host.Run("click Elneto Software Add-Ins", "wait 1000", "click Random Quotes > On/Off", "click OK", "quit")
+        Assert.Contains("CheckSecurity" & vbTab & "Checking RandomQuotes", host.Log)
+        Assert.Contains("YSEnableModule" & vbTab & "Loaded Random Quotes", host.Log)
         host.Run("click Elneto Software Add-Ins", "wait 1000", "quit")
         Dim log As String = host.Log
         Assert.Contains("CheckSecurity" & vbTab & "Checking RandomQuotes", log)

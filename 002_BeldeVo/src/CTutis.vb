@@ -195,7 +195,6 @@ BarfGracefully:
         WriteToLog("StartTutis", "File Location: " + file)
         If Not My.Computer.FileSystem.FileExists(file) Then
             YSUtil_MsgBox("Error occurred.  Could not find Tutis.exe in the installation package.")
-            Exit Function
         End If
 
         Dim pl As New CProcessList
