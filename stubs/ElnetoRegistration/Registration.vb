@@ -1,5 +1,5 @@
 ' Licence stand-in for the maker's licence library (ElnetoRegistration): the Registration module
-' that Connect.19 imports. Nothing of it is called, so it holds no members.
+' that Connect.FoldersAndLog imports. Nothing of it is called, so it holds no members.
 Namespace ElnetoRegistration
 
     Public Module Registration
