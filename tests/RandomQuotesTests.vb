@@ -2,7 +2,7 @@ Imports Xunit
 Imports ElnetoInterfaceEngine
 Imports ElnetoShared
 
-' Jobs 18-21: RandomQuotes in the engine, on a quotes file of the test's own.
+' RandomQuotes in the engine, on a quotes file of the test's own.
 Public Class RandomQuotesTests
     Private Shared Function QuotesFile(ParamArray lines() As String) As String
         Dim file As String = Path.GetTempFileName()

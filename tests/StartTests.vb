@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Jobs 1 and 17: the host stand-in starts the engine, which loads and starts each module of the
+' The host stand-in starts the engine, which loads and starts each module of the
 ' add-in folder, and at quit the modules are shut down and the process ends.
 Public Class StartTests
     <Fact>

@@ -5,7 +5,7 @@ Imports Xunit
 Imports XDMessaging
 Imports ElnetoShared
 
-' Jobs 14 and 15: Tutis.exe and its commands, and the licence checks, each of which refuses.
+' Tutis.exe and its commands, and the licence checks, each of which refuses.
 Public Class TutisTests
     <Fact>
     Public Sub CommandsOnOutlookCommandFromAnotherProcessReachTheEngine()
