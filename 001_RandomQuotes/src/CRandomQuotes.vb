@@ -18,9 +18,6 @@ Public Class CRandomQuotes
     Private Const m_section As String = "RandomQuotes"
     Private Const m_friendlyName As String = "Random Quotes"
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
     ' The interaction with the Engine is exposed with the variable "m_engine"
     Public m_engine As IEngineAPI
 
@@ -82,8 +79,8 @@ Public Class CRandomQuotes
 
 ErrorHandler:
         Dim theError As String = "Error occurred.  Reason: " & Err.Description
-        CYSUtil.YSUtil_MsgBox(theError, 0, "RandomQuotes.Startup")
-        ' A startup error is shown, then cleared, and the function returns the Integer default 0.
+        CYSUtil.YSUtil_MsgBox(theError, MsgBoxStyle.OkOnly, "RandomQuotes.Startup")
+        ' A startup error is logged, then cleared, and the function returns the Integer default 0.
         Err.Clear()
     End Function
 
@@ -263,7 +260,7 @@ ErrorHandler:
                     editorFormat = Nothing
 
                     If (formatName = "HTML") Then
-                        Dim count As Integer
+                        Dim markerPosition As Integer
 
                         Dim htmlBody As String
                         Dim htmlQuote As String
@@ -279,11 +276,11 @@ ErrorHandler:
                         ' The quote goes just before the quoted earlier message. With the marker
                         ' at position 11 in a 30-character body, bodyBefore is the first 10
                         ' characters and bodyAfter is the last 20, starting with the marker.
-                        count = InStr(1, htmlBody, "-----Original Message")
+                        markerPosition = InStr(1, htmlBody, "-----Original Message")
 
-                        If (count <> 0) Then
-                            bodyBefore = Left(htmlBody, count - 1)
-                            bodyAfter = Right(htmlBody, Len(htmlBody) - count + 1)
+                        If (markerPosition <> 0) Then
+                            bodyBefore = Left(htmlBody, markerPosition - 1)
+                            bodyAfter = Right(htmlBody, Len(htmlBody) - markerPosition + 1)
                             htmlBody = bodyBefore & htmlQuote & "<br><br>" & bodyAfter
                             WriteToLog("ItemSend", "existing html: " & htmlBody)
                         Else
@@ -311,13 +308,13 @@ ErrorHandler:
                             rtfBody = theMail.RTFBody
                             WriteToLog("ItemSend", "Original Body: " & rtfBody)
 
-                            Dim bodyCount As Integer
+                            Dim markerPosition As Integer
 
-                            bodyCount = InStr(1, rtfBody, "-----Original Message")
+                            markerPosition = InStr(1, rtfBody, "-----Original Message")
 
-                            If (bodyCount <> 0) Then
-                                bodyBefore = Left(theMail.RTFBody, bodyCount - 1)
-                                bodyAfter = Right(theMail.RTFBody, Len(theMail.RTFBody) - bodyCount + 1)
+                            If (markerPosition <> 0) Then
+                                bodyBefore = Left(theMail.RTFBody, markerPosition - 1)
+                                bodyAfter = Right(theMail.RTFBody, Len(theMail.RTFBody) - markerPosition + 1)
                                 lineNumber = 36
                                 theMail.RTFBody = bodyBefore & "\par" & vbCrLf & rtfQuote & "\par" & bodyAfter
                             Else
@@ -344,25 +341,23 @@ ErrorHandler:
 
                             Dim plainTextBody As String
                             lineNumber = 44
-                            Dim textQuote As String
-                            Dim bodyCount As Integer
+                            Dim markerPosition As Integer
 
-                            textQuote = quote
-                            bodyCount = InStr(1, Item.Body, "-----Original Message")
+                            markerPosition = InStr(1, Item.Body, "-----Original Message")
 
-                            If (bodyCount <> 0) Then
-                                bodyBefore = Left(Item.Body, bodyCount - 1)
-                                bodyAfter = Right(Item.Body, Len(Item.Body) - bodyCount + 1)
+                            If (markerPosition <> 0) Then
+                                bodyBefore = Left(Item.Body, markerPosition - 1)
+                                bodyAfter = Right(Item.Body, Len(Item.Body) - markerPosition + 1)
                                 lineNumber = 46
-                                theMail.Body = bodyBefore & textQuote & vbCrLf & vbCrLf & bodyAfter
-                                WriteToLog("ItemSend", "existing text: " & bodyBefore & textQuote & vbCrLf & vbCrLf & bodyAfter)
+                                theMail.Body = bodyBefore & quote & vbCrLf & vbCrLf & bodyAfter
+                                WriteToLog("ItemSend", "existing text: " & bodyBefore & quote & vbCrLf & vbCrLf & bodyAfter)
                             Else
                                 lineNumber = 48
                                 'need position the quote below the original email but above the user's signature
                                 lineNumber = 50
                                 ' Plain text has no end tag, so the quote is appended after two
                                 ' line breaks.
-                                plainTextBody = Item.Body & vbCrLf & vbCrLf & textQuote 'only enter two line breaks, to play with the signature line (now with out lines)
+                                plainTextBody = Item.Body & vbCrLf & vbCrLf & quote 'only enter two line breaks, to play with the signature line (now with out lines)
                                 theMail.Body = plainTextBody
                                 WriteToLog("ItemSend", "new text: " & plainTextBody)
                             End If
@@ -379,7 +374,7 @@ ErrorHandler:
 
 ErrorHandler:
         theError = "Error occurred at line " & lineNumber & ".  Reason: " & Err.Description
-        CYSUtil.YSUtil_MsgBox(theError, 0, "RandomQuotes.YSItemEvent")
+        CYSUtil.YSUtil_MsgBox(theError, MsgBoxStyle.OkOnly, "RandomQuotes.YSItemEvent")
 
     End Function
 
@@ -415,7 +410,7 @@ ErrorHandler:
         ' reached, the index goes back to 1 and reading starts again from the top.
         If (bookmarkIndex > 1) Then
             For i As Integer = 1 To bookmarkIndex - 1
-                Dim content As String = textStream.ReadLine
+                textStream.ReadLine()
                 If (textStream.EndOfStream) Then
                     bookmarkIndex = 1
                     textStream.BaseStream.Position = 0
@@ -426,14 +421,14 @@ ErrorHandler:
         End If
 
         lineNumber = 8
-        Dim done As Boolean = True
+        Dim reading As Boolean = True
         Dim line As String
         Dim quote As String = ""
         ' A quote is a run of non-blank lines, and the next blank line ends it. Each line read
         ' moves the index on by one, so the saved index is the file line where the next quote
         ' starts. For example, with lines "A", "B", "", "C", starting at 1 returns "A" & vbCrLf &
         ' "B" & vbCrLf and saves 4, so the next call starts at "C".
-        Do While done
+        Do While reading
             lineNumber = 10
             line = textStream.ReadLine
             lineNumber = 12
@@ -445,13 +440,13 @@ ErrorHandler:
                     line = textStream.ReadLine
                     If (textStream.EndOfStream) AndAlso (Trim(line) = "") Then
                         lineNumber = 14
-                        done = False
+                        reading = False
                         bookmarkIndex = 1
                         Exit While
                     End If
                 End While
 
-                done = False
+                reading = False
             Else
                 quote = quote & line & vbCrLf
                 bookmarkIndex = bookmarkIndex + 1
@@ -460,7 +455,7 @@ ErrorHandler:
                 ' again from the top.
                 If (textStream.EndOfStream) Then
                     lineNumber = 18
-                    done = False
+                    reading = False
                     bookmarkIndex = 1
                 End If
             End If
@@ -481,7 +476,7 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
         Dim theError As String = "Error occurred at line " & lineNumber & "; Reason: " & Err.Description
-        CYSUtil.YSUtil_MsgBox(theError, 0, "RandomQuotes.FetchQuote")
+        CYSUtil.YSUtil_MsgBox(theError, MsgBoxStyle.OkOnly, "RandomQuotes.FetchQuote")
         Err.Clear()
     End Function
 
@@ -530,11 +525,11 @@ ErrorHandler:
                 If Not (System.IO.File.Exists(quoteFile)) Then
                     MsgBox("Error: Unable to obtain quote.  Reason: The quotes file (at " & quoteFile & ") cannot be found.", vbOKOnly, m_friendlyName)
                 End If
-                Call CYSUtil.YSUtil_MsgBox("Error occurred: Unable to obtain quote.  Reason: The quotes file (at " & quoteFile & ") cannot be found.", 0, "RandomQuotes.InsertRandomQuote")
+                Call CYSUtil.YSUtil_MsgBox("Error occurred: Unable to obtain quote.  Reason: The quotes file (at " & quoteFile & ") cannot be found.", MsgBoxStyle.OkOnly, "RandomQuotes.InsertRandomQuote")
             End If
         Else
             MsgBox("Error: Unable to find quote file.  Reason: The quotes file (at " & quoteFile & ") cannot be found.", vbOKOnly, m_friendlyName)
-            Call CYSUtil.YSUtil_MsgBox("Error occurred: Unable to find quote file.  Reason: The quotes file (at " & quoteFile & ") cannot be found.", 0, "RandomQuotes.InsertRandomQuote")
+            Call CYSUtil.YSUtil_MsgBox("Error occurred: Unable to find quote file.  Reason: The quotes file (at " & quoteFile & ") cannot be found.", MsgBoxStyle.OkOnly, "RandomQuotes.InsertRandomQuote")
         End If
 
 
@@ -542,7 +537,7 @@ ErrorHandler:
         WriteToLog("InsertRandomQuote", "Leaving InsertRandomQuote")
         Exit Sub
 ErrorHandler:
-        Call CYSUtil.YSUtil_MsgBox("Error occurred on line: " & lineNumber & "; Reason: " & Err.Description & vbCrLf & "Quote: " & quote, 0, "RandomQuotes.InsertRandomQuote")
+        Call CYSUtil.YSUtil_MsgBox("Error occurred on line: " & lineNumber & "; Reason: " & Err.Description & vbCrLf & "Quote: " & quote, MsgBoxStyle.OkOnly, "RandomQuotes.InsertRandomQuote")
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Err.Clear()
     End Sub
