@@ -4,10 +4,6 @@ Imports ElnetoShared
 
 
 Partial Public Class Connect
-    Implements Extensibility.IDTExtensibility2
-    Implements Microsoft.Office.Core.IRibbonExtensibility
-    Implements ElnetoInterfaceEngine.IEngineAPI
-    Implements ElnetoEngineInterface.ITutis
 
     ''' <summary>
     ''' These fields are declared WithEvents so their click handlers can be bound by Handles
@@ -573,7 +569,7 @@ Partial Public Class Connect
                 sTag = "SS:1"
                 ' The warning comes after slot 1 has already been reassigned and before the
                 ' tag is written. The mapping goes ahead whatever the message box returns.
-                CYSUtil.YSUtil_MsgBox("Error occurred: Out of Explorer toolbar buttons", CType(0, MsgBoxResult), "Elneto Software Add-Ins")
+                CYSUtil.YSUtil_MsgBox("Error occurred: Out of Explorer toolbar buttons", MsgBoxStyle.OkOnly, "Elneto Software Add-Ins")
             End If
             ' The tag number always equals the number of the field the button was stored in.
             ' Adding a slot means declaring the field, adding its ElseIf branch with the

@@ -9,10 +9,6 @@ Imports ElnetoInterfaceEngine
 Imports ElnetoShared
 Imports System.Text.RegularExpressions
 Partial Public Class Connect
-    Implements Extensibility.IDTExtensibility2
-    Implements ElnetoInterfaceEngine.IEngineAPI
-    Implements ElnetoEngineInterface.ITutis
-    Implements Microsoft.Office.Core.IRibbonExtensibility
     Public Sub OnConnection(application As Object, connectMode As Extensibility.ext_ConnectMode, addInInst As Object, ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnConnection
         On Error GoTo eh
         Dim lineNum As Int32 = 10
@@ -276,8 +272,7 @@ eh:
     Private Function CreateModuleObject(ByVal ObjectName As String, ByVal AssemblyFullPathName As String) As IModuleAPI
         On Error GoTo eh
         Dim moduleAssembly As Reflection.Assembly = Reflection.Assembly.LoadFrom(AssemblyFullPathName)
-        Dim mod_obj As IModuleAPI = CType(moduleAssembly.CreateInstance(ObjectName), IModuleAPI)
-        Return mod_obj
+        Return CType(moduleAssembly.CreateInstance(ObjectName), IModuleAPI)
 eh:
         Dim theMsg As String = "Error occurred.  Reason: " & Err.Description
         YSUtil_MsgBox(theMsg, MsgBoxResult.Ok, "ElnetoSoftware.CreateModuleObject")
@@ -408,7 +403,7 @@ eh:
         Dim i As Int32
         For i = 0 To m_listOfAllModules.Count - 1
             m = CType(m_listOfAllModules.Item(i), CModuleRecord)
-            mod_obj = CType(m.ModuleInstance, IModuleAPI)
+            mod_obj = m.ModuleInstance
             If theModuleName = mod_obj.RegistryName Then
                 fnd = True
                 Exit For
@@ -463,7 +458,7 @@ eh:
         Dim mod_obj As IModuleAPI
         For i = 0 To m_listOfAllModules.Count - 1
             m = CType(m_listOfAllModules.Item(i), CModuleRecord)
-            mod_obj = CType(m.ModuleInstance, IModuleAPI)
+            mod_obj = m.ModuleInstance
             If CBool(GetSetting(YSUtil_GetAppTitle, "ElnetoSoftware", mod_obj.RegistryName, CStr(False))) And m.Enabled = False Then
                 IEngineAPI_YSEnableModule(mod_obj.RegistryName)
             End If

@@ -10,12 +10,6 @@ Imports System.Drawing
 Imports office = Microsoft.Office.Core
 
 Partial Public Class Connect
-    Implements IEngineAPI
-    Implements ITutis
-
-#Region "Private member variables"
-
-#End Region
 
 #Region "Public member methods"
 
@@ -153,7 +147,7 @@ ErrHandler:
         ' Only a list entry is created here. Later clicks are matched against newToolTipText by
         ' prefix in ExplorerButtonClick.
         Dim UIElement As New CUIElement
-        UIElement.YSModuleAPI = CType(theModule, IModuleAPI)
+        UIElement.YSModuleAPI = theModule
         UIElement.ElementIndex = buttonId
         UIElement.Tooltip = newToolTipText
         If button Is Nothing Then
@@ -228,11 +222,7 @@ ErrHandler:
     Private Function IEngineAPI_YSRemoveButtonExplorer(ByRef YSModule As Object, Optional ByRef withToolTipText As String = "") As Integer Implements IEngineAPI.YSRemoveButtonExplorer
         On Error GoTo ErrHandler
 
-        Dim theModuleName As String
-
-        theModuleName = CType(YSModule, IModuleAPI).RegistryName
-
-        IEngineAPI_YSRemoveButtonExplorer = RemoveButtonExplorer(theModuleName, withToolTipText)
+        IEngineAPI_YSRemoveButtonExplorer = RemoveButtonExplorer(CType(YSModule, IModuleAPI).RegistryName, withToolTipText)
         Exit Function
 ErrHandler:
         Dim sErrString = "Error occurred.  Reason: " & Err.Description
@@ -441,7 +431,7 @@ ErrHandler:
                 button.Tag = "Explorer Button;" & button.Tag
             End If
             iLine = 5
-            Dim bAreAllDataFromRegistry As Boolean = True
+            Dim elementAlreadyListed As Boolean = True
             'the shortcut used to associate the state of the button
             '(checked, enabled, pushed) in the toolbar with the state
             ' of the explorer menu entry for this button is the
@@ -452,9 +442,9 @@ ErrHandler:
             ' A new element goes into the button list here. The same object is added to the menu
             ' list once the matching "&Actions" entry is found.
             If UIElement Is Nothing Then
-                bAreAllDataFromRegistry = False
+                elementAlreadyListed = False
                 UIElement = New CUIElement
-                UIElement.YSModuleAPI = CType(theModule, IModuleAPI)
+                UIElement.YSModuleAPI = theModule
                 UIElement.ElementIndex = buttonId
                 UIElement.Tooltip = newToolTipText
                 UIElement.NaturalLanguageTooltip = button.TooltipText
@@ -509,7 +499,7 @@ ErrHandler:
                                 item.Tag = "Explorer Menu;" & item.Tag
                                 WriteToLog("YSOverrideExplorerMenu", "Overriding menu " & newToolTipText & " for " & theModule.RegistryName, "Engine")
                             End If
-                            If bAreAllDataFromRegistry = False Then
+                            If elementAlreadyListed = False Then
                                 iLine = 20
                                 WriteToLog("YSOverrideExplorerMenu", "Found Menu: " & item.TooltipText, "Engine")
                                 m_listOfExplorerMenus.Add(UIElement)
@@ -545,7 +535,7 @@ ErrHandler:
     Private Sub ExplorerButtonClick(Ctrl As office.CommandBarButton, ByRef CancelDefault As Boolean)
         On Error GoTo ErrHandler
 
-        Dim toolBarName As String
+        Dim sErrString As String
         WriteToLog("ExplorerButtonClick", "Button clicked: " & Ctrl.TooltipText & " in " & TypeName(Ctrl.Parent.Parent) & " (Built In: " & CStr(Ctrl.BuiltIn) & ")", "Engine")
         Dim tempTagType As String
         Dim isDefaultButtonAction As Boolean = False
@@ -606,8 +596,8 @@ ErrHandler:
         m_lastClickTime = GetTickCount()
         Exit Sub
 ErrHandler:
-        toolBarName = "Error occurred.  Reason: " & Err.Description
-        YSUtil_MsgBox(toolBarName, vbOKOnly, "ElnetoSoftware.ExplorerButtonClick")
+        sErrString = "Error occurred.  Reason: " & Err.Description
+        YSUtil_MsgBox(sErrString, vbOKOnly, "ElnetoSoftware.ExplorerButtonClick")
         m_lastClickTime = GetTickCount()
     End Sub
 

@@ -7,10 +7,6 @@ Imports Microsoft.Office.Interop.Outlook
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
 Partial Public Class Connect
-  Implements Extensibility.IDTExtensibility2
-  Implements IRibbonExtensibility
-  Implements ElnetoInterfaceEngine.IEngineAPI
-  Implements ElnetoEngineInterface.ITutis
 
 #Region "Explorer Menu Button Handlers"
 

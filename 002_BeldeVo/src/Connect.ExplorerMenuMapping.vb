@@ -5,10 +5,6 @@ Imports ElnetoEngineInterface
 Imports ElnetoShared
 
 Partial Public Class Connect
-    Implements IDTExtensibility2
-    Implements ITutis
-    Implements IRibbonExtensibility
-    Implements IEngineAPI
 
 #Region " Functions "
     ''' <summary>
@@ -18,7 +14,6 @@ Partial Public Class Connect
     ''' with the same number in both.
     ''' </summary>
     Private Sub MapExplorerMenu(ByVal cmdMenu As CommandBarButton)
-        Dim strMsg As String
 
         ' A Nothing button is ignored. No slot is taken and no message is shown.
         If cmdMenu Is Nothing = False Then
@@ -276,8 +271,7 @@ Partial Public Class Connect
 
                 ' Reached only when all 79 slots are held. In this branch the button gets no
                 ' "SS:n" tag.
-                strMsg = "Error occurred: Out of Menu space"
-                CYSUtil.YSUtil_MsgBox(strMsg, , "ElnetoSoftware.MapExplorerMenu")
+                CYSUtil.YSUtil_MsgBox("Error occurred: Out of Menu space", , "ElnetoSoftware.MapExplorerMenu")
             End If
 
         End If

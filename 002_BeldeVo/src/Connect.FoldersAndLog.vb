@@ -13,9 +13,7 @@ Imports Microsoft.Office.Interop
 #End Region
 
 Partial Public Class Connect
-    Implements Extensibility.IDTExtensibility2, Microsoft.Office.Core.IRibbonExtensibility, ElnetoInterfaceEngine.IEngineAPI, ElnetoEngineInterface.ITutis
 
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
     ''' <summary>
     ''' Returns Nothing when the input is not an olFolder. Any error also jumps to ErrHandler
@@ -29,8 +27,7 @@ Partial Public Class Connect
         'Post-- The full string is returned to the caller and the folder object is unchanged
 
         Dim strPath As String           'this is the string that is built and passed to outer procedures
-        Dim objParent As Object 'not to be used as an actual object, but rather an 'original' object passed into the current procedure
-        Dim strBogus As String          'this is the string grabbed from the parent object so it is recursed properly
+        Dim parentPath As String        'this is the string grabbed from the parent object so it is recursed properly
 
         Debug.Assert(TypeOf olFolderItem Is Microsoft.Office.Interop.Outlook.Folder)
         If olFolderItem.Class = Microsoft.Office.Interop.Outlook.OlObjectClass.olFolder Then
@@ -45,12 +42,11 @@ Partial Public Class Connect
                     strPath = Right(strPath, Len(strPath) - 1) 'chop off the leading slash
                 End While
             ElseIf olFolderItem.Parent.Class = Microsoft.Office.Interop.Outlook.OlObjectClass.olFolder Then 'true if we are not at the root level
-                objParent = olFolderItem
                 ' The parent's path is built first and the child is appended after it, so the
                 ' result reads root-first, e.g. "Root\Inbox\Sub".
-                strBogus = YSFolderPath(objParent.Parent) 'the recursive call
-                If strBogus Is Nothing Then Exit Function
-                strPath = strBogus & "\" & ElnetoShared.CYSUtil.YSUtil_NormalizePath(olFolderItem.Name, "-")
+                parentPath = YSFolderPath(olFolderItem.Parent) 'the recursive call
+                If parentPath Is Nothing Then Exit Function
+                strPath = parentPath & "\" & ElnetoShared.CYSUtil.YSUtil_NormalizePath(olFolderItem.Name, "-")
             Else 'we must be at the root level, so recursion is over--note that even if a root folder is a slash or other folder delimiter, it gets chomped up in the normalization
                 strPath = ElnetoShared.CYSUtil.YSUtil_NormalizePath(olFolderItem.Name, "-")
             End If
@@ -61,7 +57,6 @@ ErrHandler:
 
     End Function
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
 
     Private Function ElnetoInterfaceEngine_IEngineAPI_YSDeleteFromOutlookFolder(ByRef outlookFolderId As Microsoft.Office.Interop.Outlook.OlDefaultFolders, ByRef subject As String) As Integer Implements ElnetoInterfaceEngine.IEngineAPI.YSDeleteFromOutlookFolder
         On Error GoTo LocalError
@@ -69,8 +64,8 @@ ErrHandler:
         ' returns -1. Success returns 0.
         ElnetoInterfaceEngine_IEngineAPI_YSDeleteFromOutlookFolder = -1
         Dim itmOutlookItem As Object
-        Dim nmspMapi1 As Microsoft.Office.Interop.Outlook.NameSpace = Me.m_olApp.GetNamespace("MAPI")
-        Dim fldrOutlookFolder As Microsoft.Office.Interop.Outlook.MAPIFolder = nmspMapi1.GetDefaultFolder(outlookFolderId)
+        Dim nmspMapi As Microsoft.Office.Interop.Outlook.NameSpace = Me.m_olApp.GetNamespace("MAPI")
+        Dim fldrOutlookFolder As Microsoft.Office.Interop.Outlook.MAPIFolder = nmspMapi.GetDefaultFolder(outlookFolderId)
         Dim fldrItems As Outlook.Items = fldrOutlookFolder.Items
         Dim i As Integer
 
@@ -144,16 +139,9 @@ LocalError:
         Exit Sub
 
 LocalError:
-        MsgBox("Error occurred at line " & CStr(errLine) & ".  Reason: " & Err.Description & "",
+        MsgBox("Error occurred at line " & CStr(errLine) & ".  Reason: " & Err.Description,
                , "ElnetoSoftware.WriteToLog")
     End Sub
-
-#Region "Support Routines and Functions"
-
-
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#End Region
 
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
     ' Send String Window Message Structure

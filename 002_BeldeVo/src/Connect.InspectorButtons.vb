@@ -24,11 +24,6 @@ Imports System.Runtime.InteropServices.ComTypes
 
 Partial Public Class Connect
 
-    Implements Extensibility.IDTExtensibility2
-    Implements IRibbonExtensibility
-    Implements IEngineAPI
-    Implements ITutis
-
     ''' <summary>
     ''' Runs for every new message window. It resets the per-window add counters, checks whether the
     ''' item has finished loading, and for anything but a note restarts the one shared timer that
@@ -174,12 +169,12 @@ EH:
         On Error GoTo EH
 
         Dim returnValue As Integer = -1
-        Dim frmBars As CommandBar
+        Dim inspectorToolbar As CommandBar
         Dim i As Integer
         Dim iCount As Integer
         Dim lineNumber As Integer
         Dim blnFound As Boolean
-        Dim btnU As CommandBarButton = Nothing
+        Dim matchedButton As CommandBarButton = Nothing
         Dim addToInspector As Boolean
         Dim currentItem As Object
 
@@ -195,22 +190,22 @@ EH:
             blnFound = False
 
             lineNumber = 2
-            frmBars = FindInspectorToolbar(inspector)
+            inspectorToolbar = FindInspectorToolbar(inspector)
 
-            If Not (frmBars Is Nothing) Then
+            If Not (inspectorToolbar Is Nothing) Then
                 lineNumber = 4
-                iCount = frmBars.Controls.Count
+                iCount = inspectorToolbar.Controls.Count
                 For i = 1 To iCount
                     lineNumber = 6
 
                     ' This is a prefix match, so "Secure" matches a tooltip "Secure Send". An
                     ' empty toolTipText matches the first control.
-                    If Left(frmBars.Controls(i).TooltipText, Len(toolTipText)) = toolTipText Then
+                    If Left(inspectorToolbar.Controls(i).TooltipText, Len(toolTipText)) = toolTipText Then
                         lineNumber = 8
 
                         ' If the matching control is not a button, DirectCast raises an error and
                         ' the function returns -1.
-                        btnU = DirectCast(frmBars.Controls(i), CommandBarButton)
+                        matchedButton = DirectCast(inspectorToolbar.Controls(i), CommandBarButton)
                         blnFound = True
                         Exit For
                     End If
@@ -219,8 +214,8 @@ EH:
                 If blnFound = True Then
                     lineNumber = 10
 
-                    btnU.State = buttonState
-                    btnU.Caption = buttonCaption
+                    matchedButton.State = buttonState
+                    matchedButton.Caption = buttonCaption
                     ' Only the exact caption "BCC On" clears the pressed flag. Every other
                     ' caption, including empty, sets it.
                     If buttonCaption = "BCC On" Then
@@ -231,20 +226,20 @@ EH:
                     Dim ysModuleAPI As IModuleAPI = DirectCast(YSModule, IModuleAPI)
                     ' With no file name given, the face is looked up by the module's RegistryName.
                     If buttonFileName <> "" Then
-                        PasteButtonFace(btnU, buttonFileName, 0, inspector)
+                        PasteButtonFace(matchedButton, buttonFileName, 0, inspector)
                     Else
-                        PasteButtonFace(btnU, ysModuleAPI.RegistryName, 0, inspector)
+                        PasteButtonFace(matchedButton, ysModuleAPI.RegistryName, 0, inspector)
                     End If
                     ysModuleAPI = Nothing
 
-                    btnU = Nothing
+                    matchedButton = Nothing
                 End If
             End If
         End If
 
         lineNumber = 14
 
-        frmBars = Nothing
+        inspectorToolbar = Nothing
 
         Return 0
 EH:
@@ -268,7 +263,7 @@ EH:
         Dim inspectorToolbar As CommandBar
         Dim buttonIdx As Integer
         Dim buttonFound As Boolean = False
-        Dim theWordId As Integer
+        Dim controlId As Integer
         Dim currentItem As Object
 
         If Not (olInspector Is Nothing) Then
@@ -286,15 +281,15 @@ EH:
                 If (inspectorToolbar IsNot Nothing) Then
 
                     'Look for the button in the built-in section first.  We search from most likely to least likely
-                    theWordId = 0
+                    controlId = 0
                     ' These three tooltips belong to built-in buttons and are matched by control
                     ' ID instead of text. All other tooltips are matched by prefix.
                     If toolTipText = "&Reply" Then
-                        theWordId = 354
+                        controlId = 354
                     ElseIf toolTipText = "Reply to A&ll" Then
-                        theWordId = 355
+                        controlId = 355
                     ElseIf toolTipText = "For&ward" Then
-                        theWordId = 356
+                        controlId = 356
                     End If
 
                     'First check on the standard commandbar
@@ -302,7 +297,7 @@ EH:
                         If TypeOf inspectorToolbar.Controls(buttonIdx) Is CommandBarButton Then
                             theToolbarButton = CType(inspectorToolbar.Controls(buttonIdx), CommandBarButton)
 
-                            If theWordId = 0 Then
+                            If controlId = 0 Then
                                 'Assume that we are not looking for a native button
                                 If Left(theToolbarButton.TooltipText, Len(toolTipText)) = toolTipText Then
                                     buttonFound = True
@@ -310,7 +305,7 @@ EH:
                                     Exit For
                                 End If
                             Else
-                                If theToolbarButton.Id = theWordId Then
+                                If theToolbarButton.Id = controlId Then
                                     buttonFound = True
                                     returnValue = theToolbarButton
                                     Exit For
@@ -397,12 +392,12 @@ EH:
                 End If
 
                 theLineNumber = 5
-                Dim buttonFoundInDBase As Boolean = True
+                Dim elementAlreadyListed As Boolean = True
                 ' A new CUIElement is registered only when none exists yet for this tooltip and
                 ' button id.
                 udtUIElement = FindUIElementInspector(newToolTipText, buttonId)
                 If udtUIElement Is Nothing Then
-                    buttonFoundInDBase = False
+                    elementAlreadyListed = False
                     udtNewUIElement = New CUIElement
 
                     udtNewUIElement.YSModuleAPI = YSModuleAPI
@@ -453,7 +448,7 @@ EH:
                                 ' The new CUIElement goes into the menu list too, so one element
                                 ' stands for both the button and the menu entry. Nothing is added
                                 ' when the element was already registered.
-                                If buttonFoundInDBase = False Then
+                                If elementAlreadyListed = False Then
                                     theLineNumber = 20
                                     WriteToLog("YSOverrideInspectorMenu", "Found Menu: " & udtButton.TooltipText, "Engine")
                                     m_listOfInspectorMenus.Add(udtNewUIElement)
@@ -497,7 +492,7 @@ EH:
 
         Dim returnValue As Integer = -1   'Assume failure
         Dim uiElementIdx As Integer
-        Dim buttonFoundInDBase As Boolean
+        Dim elementAlreadyListed As Boolean
         Dim lineNumber As Integer
 
         Dim originalButton As CommandBarButton = Nothing      'Button to help duplicate on each inspector
@@ -518,12 +513,12 @@ EH:
         lineNumber = 100
 
         If addToInspector Then
-            buttonFoundInDBase = False
+            elementAlreadyListed = False
             For uiElementIdx = 0 To m_listOfInspectorButtons.Count - 1
                 udtUIElement = DirectCast(m_listOfInspectorButtons(uiElementIdx), CUIElement)
 
                 If udtUIElement.Tooltip = newToolTipText Then
-                    buttonFoundInDBase = True
+                    elementAlreadyListed = True
                     Exit For
                 End If
                 udtUIElement = Nothing
@@ -531,7 +526,7 @@ EH:
 
             udtUIElement = Nothing
 
-            If buttonFoundInDBase = False Then
+            If elementAlreadyListed = False Then
                 ' Insert a new UIElement object in the buttons array
                 udtUIElement = New CUIElement
                 udtUIElement.YSModuleAPI = DirectCast(YSModule, IModuleAPI)
@@ -627,8 +622,7 @@ EH:
         On Error GoTo EH
 
         Dim returnValue As Integer
-        Dim moduleName As String = DirectCast(YSModule, IModuleAPI).RegistryName
-        Return RemoveButtonInspector(moduleName, withToolTipText)
+        Return RemoveButtonInspector(DirectCast(YSModule, IModuleAPI).RegistryName, withToolTipText)
 EH:
         Dim theMsg As String = "Error occurred.  Reason: " & Err.Description
         YSUtil_MsgBox(theMsg, , "ElnetoSoftware.YSRemoveButtonInspector")
@@ -712,8 +706,6 @@ EH:
         Dim moduleFound As Boolean = False
         Dim pictureFound As Boolean = False
 
-        Dim returnValue As Integer
-
         wordModuleIndex = GetWordModuleIndex(withToolTipText, moduleFound, pictureFound)
         ' An index of 0 means no Word button, so no settings are written.
         If wordModuleIndex <> 0 Then
@@ -749,8 +741,7 @@ EH:
         Next iIdx
         openInspectors = Nothing
 
-        returnValue = 0
-        Return returnValue
+        Return 0
 EH:
         Dim theMsg As String = "Error occurred.  Reason: " & Err.Description
         YSUtil_MsgBox(theMsg, , "ElnetoSoftware.RemoveToolbarButtonInspectors")

@@ -11,10 +11,7 @@ Imports Microsoft.Office.Interop
 Imports Microsoft.Win32
 Imports VB = Microsoft.VisualBasic
 
-Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
-    Implements Microsoft.Office.Core.IRibbonExtensibility
-    Implements ElnetoInterfaceEngine.IEngineAPI
-    Implements ElnetoEngineInterface.ITutis
+Partial Public Class Connect
 
 #Region "Private Synch Calls"
 
@@ -75,20 +72,20 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
                             ' are left alone.
                             If Left(tempModuleIdString, 3) = MODULE_ID_STRING Then
 
-                                Dim strNLT As String
+                                Dim strButtonTag As String
                                 Dim strToolTip As String
 
                                 lLine = 10
 
                                 ' The full Tag is passed on, not the id that was extracted from
                                 ' it.
-                                strNLT = barCommandButton.Tag
+                                strButtonTag = barCommandButton.Tag
                                 strToolTip = barCommandButton.TooltipText
 
                                 lLine = 12
-                                UnmapInspectorButton(strNLT)
+                                UnmapInspectorButton(strButtonTag)
 
-                                WriteToLog("RemoveButtonsFromStandard", "Unmapping button " & strNLT & " (" & strToolTip & ")", "Engine")
+                                WriteToLog("RemoveButtonsFromStandard", "Unmapping button " & strButtonTag & " (" & strToolTip & ")", "Engine")
                             End If
                             barCommandButton = Nothing
                         End If
@@ -151,18 +148,18 @@ standardToolbar_Error:
 
                             If Left(tempModuleIdString, 3) = MODULE_ID_STRING Then
 
-                                Dim strNLT As String
+                                Dim strButtonTag As String
                                 Dim strToolTip As String
 
                                 lLine = 10
 
-                                strNLT = barCommandButton.Tag
+                                strButtonTag = barCommandButton.Tag
                                 strToolTip = barCommandButton.TooltipText
 
                                 lLine = 12
-                                UnmapInspectorButton(strNLT)
+                                UnmapInspectorButton(strButtonTag)
 
-                                WriteToLog("CloseInspector", "Unmapping button " & strNLT & " (" & strToolTip & ")", "Engine")
+                                WriteToLog("CloseInspector", "Unmapping button " & strButtonTag & " (" & strToolTip & ")", "Engine")
 
                             End If
                             barCommandButton = Nothing
@@ -235,18 +232,18 @@ customToolbar_Error:
                             tempModuleIdString = ExtractTagId(tempTagString)
 
                             If Left(tempModuleIdString, 3) = MODULE_ID_STRING Then
-                                Dim strNLT As String
+                                Dim strButtonTag As String
                                 Dim strToolTip As String
 
                                 lLine = 10
 
-                                strNLT = barCommandButton.Tag()
+                                strButtonTag = barCommandButton.Tag()
                                 strToolTip = barCommandButton.TooltipText
 
                                 lLine = 12
-                                UnmapInspectorButton(strNLT)
+                                UnmapInspectorButton(strButtonTag)
 
-                                WriteToLog("RemoveMenuFromCustom", "Unmapping menu " & strNLT & " (" & strToolTip & ")", "Engine")
+                                WriteToLog("RemoveMenuFromCustom", "Unmapping menu " & strButtonTag & " (" & strToolTip & ")", "Engine")
 
                             End If
 
@@ -359,11 +356,9 @@ inspectoraddmenu_error:
 
     Private Function ElnetoInterfaceEngine_IEngineAPI_YSRemoveMenuInspector(ByRef YSModule As Object, Optional ByRef withToolTipText As String = "") As Integer Implements IEngineAPI.YSRemoveMenuInspector
         On Error GoTo removeMenuInspector_error
-        Dim theModuleName As String
         ' If YSModule does not implement IModuleAPI, the cast fails. The handler then shows a
         ' message and the function returns 0.
-        theModuleName = CType(YSModule, IModuleAPI).RegistryName
-        ElnetoInterfaceEngine_IEngineAPI_YSRemoveMenuInspector = RemoveMenuInspector(theModuleName, withToolTipText)
+        ElnetoInterfaceEngine_IEngineAPI_YSRemoveMenuInspector = RemoveMenuInspector(CType(YSModule, IModuleAPI).RegistryName, withToolTipText)
         Exit Function
 
 removeMenuInspector_error:
@@ -378,23 +373,23 @@ removeMenuInspector_error:
         Dim indx As Integer
         Dim elem As CUIElement
 
-        Dim index As Integer
+        Dim wordModuleIndex As Integer
         ' With a tooltip, the Word module index is looked up by that tooltip; otherwise it is
         ' looked up by the module's registry name.
         If withToolTipText <> "" Then
             'The idx returned at this point is the same as the worddoc module
             'So once index is found, appropriate customizations to be done
-            index = GetWordModuleIndex(withToolTipText, True, False)
+            wordModuleIndex = GetWordModuleIndex(withToolTipText, True, False)
         Else
-            index = GetWordModuleIndex(theModuleName, True, True)
+            wordModuleIndex = GetWordModuleIndex(theModuleName, True, True)
         End If
 
         ' The registry flags are written only for a nonzero index, and before the in-memory list
         ' is changed. They therefore persist even if the removal below fails.
-        If index <> 0 Then
+        If wordModuleIndex <> 0 Then
             ' The key name carries the index. For example, index 3 writes "Inspector MenuVisible3"
             ' = "False".
-            VB.Interaction.SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftwareWord", "Inspector MenuVisible" & CStr(index), CStr(False))
+            VB.Interaction.SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftwareWord", "Inspector MenuVisible" & CStr(wordModuleIndex), CStr(False))
             VB.Interaction.SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftwareWord", "CleanInspectorWanted", CStr(True))
             VB.Interaction.SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftwareWord", "WordUIRefreshWanted", CStr(True))
         End If

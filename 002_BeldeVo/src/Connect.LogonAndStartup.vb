@@ -15,10 +15,6 @@ Imports HookLibrary
 #End Region
 Partial Public Class Connect
 
-#Region " Private Connect Inner Ariables "
-
-#End Region
-
 #Region "Outlook Events"
     Private Sub m_olDistListItem_Open(ByRef Cancel As Boolean) Handles m_olDistListItem.Open
         On Error GoTo LocalErrorHandler
@@ -333,18 +329,17 @@ LocalErrorHandler:
         On Error GoTo LocalErrorHandler
 
         Dim strAppDataFolder As String
-        Dim blnCreate As Boolean = False
-        ' blnCreate is False, so the folder is not created by this call. The next check creates
+        ' Passing False means the folder is not created by this call. The next check creates
         ' it.
-        strAppDataFolder = YSUtil_GetAppDataFolder(blnCreate)
+        strAppDataFolder = YSUtil_GetAppDataFolder(False)
 
         If Not My.Computer.FileSystem.DirectoryExists(strAppDataFolder) Then
             YSUtil_MakeFullPath(strAppDataFolder)
         End If
 
-        Dim xx As CLog = New CLog
+        Dim theLog As CLog = New CLog
         ' The log is truncated on every start, so it only holds the current session.
-        xx.Truncate()
+        theLog.Truncate()
 
         WriteToLog("Startup", "Outlook Version: " & m_olApp.Version, "Engine")
         WriteToLog("Startup", "Elneto Software Add-Ins version: " & GetVersion(), "Engine")
@@ -360,8 +355,7 @@ LocalErrorHandler:
         End If
 
         Dim strTempFolder As String
-        Dim blnCreate2 = True
-        strTempFolder = YSUtil_GetUserTempFolder(blnCreate2)
+        strTempFolder = YSUtil_GetUserTempFolder(True)
 
         ' A temp folder left from an earlier session is passed to YSUtil_RecursiveDeleteFolder, so
         ' its contents do not carry over.

@@ -8,15 +8,10 @@ Imports ElnetoShared.CYSUtil
 Imports ElnetoShared.CExtendedMAPIProperties
 Imports ElnetoTimers
 Imports ElnetoShared
-Imports H = System.Runtime.InteropServices.Marshal
 Imports System.Runtime.Versioning
 Imports ElnetoInterfaceEngine
 
 Partial Public Class Connect
-
-#Region "Private Data"
-
-#End Region
 
 #Region "Outlook-Specific Functions"
 
@@ -144,13 +139,13 @@ CatchException:
         ' The item lives outside the default store, so the parent folder's StoreID is passed to
         ' GetItemFromID.
         Dim rdoFolder As RDOFolder2 = Item.Parent
-        Dim projItemEntryId As String = Item.EntryID
+        Dim itemEntryId As String = Item.EntryID
         Dim strBoxEntryId As String = rdoFolder.EntryID
         Dim strBoxStoreId As String = rdoFolder.StoreID
 
-        Dim olItem As Object = m_olApp.GetNamespace("MAPI").GetItemFromID(projItemEntryId, strBoxStoreId)
+        Dim olItem As Object = m_olApp.GetNamespace("MAPI").GetItemFromID(itemEntryId, strBoxStoreId)
         If olItem Is Nothing Then
-            YSUtil_MsgBox("Error occurred.  Could not obtain olItem reference.", 0, "ElnetoSoftware.SharedItems_ItemAdd")
+            YSUtil_MsgBox("Error occurred.  Could not obtain olItem reference.", MsgBoxStyle.OkOnly, "ElnetoSoftware.SharedItems_ItemAdd")
             Exit Sub
         End If
 

@@ -11,12 +11,6 @@ Imports ElnetoShared
 
 Partial Public Class Connect
 
-    Implements Extensibility.IDTExtensibility2
-    Implements Microsoft.Office.Core.IRibbonExtensibility
-    Implements ElnetoInterfaceEngine.IEngineAPI
-    Implements ElnetoEngineInterface.ITutis
-
-
 #Region "  Button Click Event Notifications  "
 
     Public Function ElnetoGroup_GetVisible(ByVal Control As Office.IRibbonControl) As Boolean
@@ -170,35 +164,35 @@ ErrorHandler:
             Return
         End If
 
-        Dim theModuleRecord As CUIElement
+        Dim theUIElement As CUIElement
         Dim theIndex As Integer
         Dim YSModuleAPI As ElnetoInterfaceEngine.IModuleAPI
-        Dim myValue As Boolean
+        Dim cancelDefault As Boolean
 
         For theIndex = 0 To m_listOfExplorerButtons.Count - 1
             theErrorLine = 6
-            theModuleRecord = CType(m_listOfExplorerButtons.Item(theIndex), CUIElement)
+            theUIElement = CType(m_listOfExplorerButtons.Item(theIndex), CUIElement)
             theErrorLine = 8
-            YSModuleAPI = theModuleRecord.YSModuleAPI
+            YSModuleAPI = theUIElement.YSModuleAPI
 
             theErrorLine = 10
 
             WriteToLog("ElnetoGroup_ExplorerButtonClick", "Comparing to '" & YSModuleAPI.RegistryName & "'", "Engine")
-            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theModuleRecord.ButtonCaption & "'", "Engine")
-            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theModuleRecord.ButtonFileName & "'", "Engine")
-            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theModuleRecord.ElementIndex & "'", "Engine")
-            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theModuleRecord.Tooltip & "'", "Engine")
+            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theUIElement.ButtonCaption & "'", "Engine")
+            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theUIElement.ButtonFileName & "'", "Engine")
+            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theUIElement.ElementIndex & "'", "Engine")
+            WriteToLog("ElnetoGroup_ExplorerButtonClick", "Also comparing to '" & theUIElement.Tooltip & "'", "Engine")
 
             ' Or does not short-circuit, so all four comparisons run. The first record matching by
             ' registry name, caption or file name on the tag, or by registry name on the id, gets
             ' the click.
             If Control.Tag = YSModuleAPI.RegistryName Or _
                Control.Id = YSModuleAPI.RegistryName Or _
-               Control.Tag = theModuleRecord.ButtonFileName Or _
-               Control.Tag = theModuleRecord.ButtonCaption Then
+               Control.Tag = theUIElement.ButtonFileName Or _
+               Control.Tag = theUIElement.ButtonCaption Then
 
                 WriteToLog("ElnetoGroup_ExplorerButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
-                WriteToLog("ElnetoGroup_ExplorerButtonClick", "with element index: " & theModuleRecord.ElementIndex, "Engine")
+                WriteToLog("ElnetoGroup_ExplorerButtonClick", "with element index: " & theUIElement.ElementIndex, "Engine")
                 theErrorLine = 11
                 ' RenameAttachments first receives the control's Context as an item-open event,
                 ' then falls into the Else branch for its button action. The watch outputs are not
@@ -213,7 +207,7 @@ ErrorHandler:
                 If YSModuleAPI.RegistryName = "AlwaysBCC" Then
                     WriteToLog("ElnetoGroup_ExplorerButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
                     WriteToLog("ElnetoGroup_ExplorerButtonClick", "with button toggle: " & m_alwaysBCCIsPressed, "Engine")
-                    YSModuleAPI.YSButtonAction(theModuleRecord.ElementIndex, myValue)
+                    YSModuleAPI.YSButtonAction(theUIElement.ElementIndex, cancelDefault)
 
                     WriteToLog("ElnetoGroup_ExplorerButtonClick", "Control.Tag: " & Control.Tag, "Engine")
 
@@ -227,15 +221,15 @@ ErrorHandler:
                     Exit For
                 Else
                     theErrorLine = 12
-                    YSModuleAPI.YSButtonAction(theModuleRecord.ElementIndex, myValue)
+                    YSModuleAPI.YSButtonAction(theUIElement.ElementIndex, cancelDefault)
                     Exit For
                 End If
             End If
             YSModuleAPI = Nothing
-            theModuleRecord = Nothing
+            theUIElement = Nothing
         Next
         YSModuleAPI = Nothing
-        theModuleRecord = Nothing
+        theUIElement = Nothing
 
         Return
 
@@ -243,7 +237,7 @@ ErrorHandler:
 ErrorHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred at line " & theErrorLine & ".  Reason: " & Err.Description, vbOK, "ElnetoSoftware.ElnetoGroup_ExplorerButtonClick")
         YSModuleAPI = Nothing
-        theModuleRecord = Nothing
+        theUIElement = Nothing
     End Sub
 
     Public Sub ElnetoGroup_ButtonClick(ByVal Control As Office.IRibbonControl)
@@ -257,25 +251,25 @@ ErrorHandler:
             Return
         End If
 
-        Dim theModuleRecord As CUIElement
+        Dim theUIElement As CUIElement
         Dim theIndex As Integer
         Dim YSModuleAPI As ElnetoInterfaceEngine.IModuleAPI
-        Dim myValue As Boolean
+        Dim cancelDefault As Boolean
 
         For theIndex = 0 To m_listOfInspectorButtons.Count - 1
-            theModuleRecord = CType(m_listOfInspectorButtons.Item(theIndex), CUIElement)
-            YSModuleAPI = theModuleRecord.YSModuleAPI
+            theUIElement = CType(m_listOfInspectorButtons.Item(theIndex), CUIElement)
+            YSModuleAPI = theUIElement.YSModuleAPI
 
             WriteToLog("ElnetoGroup_ButtonClick", "Comparing to '" & YSModuleAPI.RegistryName & "'", "Engine")
-            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theModuleRecord.ButtonCaption & "'", "Engine")
-            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theModuleRecord.ButtonFileName & "'", "Engine")
-            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theModuleRecord.ElementIndex & "'", "Engine")
-            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theModuleRecord.Tooltip & "'", "Engine")
+            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theUIElement.ButtonCaption & "'", "Engine")
+            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theUIElement.ButtonFileName & "'", "Engine")
+            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theUIElement.ElementIndex & "'", "Engine")
+            WriteToLog("ElnetoGroup_ButtonClick", "Also comparing to '" & theUIElement.Tooltip & "'", "Engine")
 
             ' Unlike the explorer dispatch, the button caption is not compared here.
             If Control.Tag = YSModuleAPI.RegistryName Or _
                Control.Id = YSModuleAPI.RegistryName Or _
-               Control.Tag = theModuleRecord.ButtonFileName Then
+               Control.Tag = theUIElement.ButtonFileName Then
 
                 WriteToLog("ElnetoGroup_ButtonClick", "SI Initial Compare: " & YSModuleAPI.RegistryName, "Engine")
 
@@ -288,22 +282,22 @@ ErrorHandler:
                    YSModuleAPI.RegistryName = "QuickTextHotkeys" Or _
                    YSModuleAPI.RegistryName = "QuickTextHotkeysPro" Then
 
-                    Dim theControlName As String = YSModuleAPI.RegistryName & "-" & Trim(theModuleRecord.ElementIndex)
+                    Dim theControlName As String = YSModuleAPI.RegistryName & "-" & Trim(theUIElement.ElementIndex)
 
                     WriteToLog("ElnetoGroup_ButtonClick", "SI Compare: " & Control.Id & " vs " & theControlName, "Engine")
 
                     If Control.Id = theControlName Then
                         WriteToLog("ElnetoGroup_ButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
-                        WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theModuleRecord.ElementIndex, "Engine")
+                        WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theUIElement.ElementIndex, "Engine")
 
-                        YSModuleAPI.YSButtonAction(theModuleRecord.ElementIndex, myValue)
+                        YSModuleAPI.YSButtonAction(theUIElement.ElementIndex, cancelDefault)
                         Exit For
                     End If
 
                 ElseIf YSModuleAPI.RegistryName = "AlwaysBCC" Then
                     WriteToLog("ElnetoGroup_ButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
                     WriteToLog("ElnetoGroup_ButtonClick", "with button toggle: " & m_alwaysBCCIsPressed, "Engine")
-                    YSModuleAPI.YSButtonAction(theModuleRecord.ElementIndex, myValue)
+                    YSModuleAPI.YSButtonAction(theUIElement.ElementIndex, cancelDefault)
 
                     WriteToLog("ElnetoGroup_ButtonClick", "Control.Tag: " & Control.Tag, "Engine")
 
@@ -322,22 +316,22 @@ ErrorHandler:
                     If Not (Control.Context Is Nothing) Then _
                         YSModuleAPI.YSItemEvent(EventSelectorType.EventSelectorItemisOpen, Control.Context, watch, objectToWatch, objectIDToWatch)
                     WriteToLog("ElnetoGroup_ButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
-                    WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theModuleRecord.ElementIndex, "Engine")
-                    YSModuleAPI.YSButtonAction(theModuleRecord.ElementIndex, myValue)
+                    WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theUIElement.ElementIndex, "Engine")
+                    YSModuleAPI.YSButtonAction(theUIElement.ElementIndex, cancelDefault)
                     Exit For
                 Else
                     WriteToLog("ElnetoGroup_ButtonClick", "Sending click to '" & YSModuleAPI.RegistryName & "'", "Engine")
-                    WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theModuleRecord.ElementIndex, "Engine")
+                    WriteToLog("ElnetoGroup_ButtonClick", "with element index: " & theUIElement.ElementIndex, "Engine")
 
-                    YSModuleAPI.YSButtonAction(theModuleRecord.ElementIndex, myValue)
+                    YSModuleAPI.YSButtonAction(theUIElement.ElementIndex, cancelDefault)
                     Exit For
                 End If
             End If
             YSModuleAPI = Nothing
-            theModuleRecord = Nothing
+            theUIElement = Nothing
         Next
         YSModuleAPI = Nothing
-        theModuleRecord = Nothing
+        theUIElement = Nothing
 
         Return
 
@@ -345,7 +339,7 @@ ErrorHandler:
 ErrorHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, vbOK, "ElnetoSoftware.ButtonClick")
         YSModuleAPI = Nothing
-        theModuleRecord = Nothing
+        theUIElement = Nothing
     End Sub
 
     Public Function ElnetoGroup_GetLabel(ByVal Control As Office.IRibbonControl) As String
@@ -384,19 +378,19 @@ ErrorHandler:
         WriteToLog("ElnetoGroup_ContextualTabsClick", "Click: " & _
                    "Control.Id: " & Control.Id & "; " & _
                    "Typename(Control.Context): " & TypeName(Control.Context), "Engine")
-        Dim myAttachmentSelectorion As AttachmentSelection = Nothing
+        Dim myAttachmentSelection As AttachmentSelection = Nothing
 
         ' The handler returns without dispatching when the active window yields no attachment
         ' selection.
-        myAttachmentSelectorion = TryCast(m_olApp.ActiveWindow.AttachmentSelection, AttachmentSelection)
-        If myAttachmentSelectorion Is Nothing Then
+        myAttachmentSelection = TryCast(m_olApp.ActiveWindow.AttachmentSelection, AttachmentSelection)
+        If myAttachmentSelection Is Nothing Then
             WriteToLog("ElnetoGroup_ContextualTabsClick", "AttachmentSelector is nothing", "Engine")
             Return
         Else
             WriteToLog("ElnetoGroup_ContextualTabsClick", "AttachmentSelector is valid", "Engine")
         End If
 
-        MenuAttachmentsClick(myAttachmentSelectorion)
+        MenuAttachmentsClick(myAttachmentSelection)
         Return
 
 ErrorHandler:
@@ -409,9 +403,9 @@ ErrorHandler:
                    "Typename(Control.Context): " & TypeName(Control.Context), "Engine")
         ' This handler has no On Error, so a Context that is not an AttachmentSelection raises an
         ' exception from CType.
-        Dim myAttachmentSelectorion As AttachmentSelection = CType(Control.Context, AttachmentSelection)
+        Dim myAttachmentSelection As AttachmentSelection = CType(Control.Context, AttachmentSelection)
 
-        MenuAttachmentsClick(myAttachmentSelectorion)
+        MenuAttachmentsClick(myAttachmentSelection)
     End Sub
 
     Public Sub MenuAttachmentsClick(ByVal myAttachmentSelection As AttachmentSelection)
@@ -430,23 +424,23 @@ ErrorHandler:
             YSModuleAPI = (CType(m_listOfAllModules.Item(theIndex), CModuleRecord)).ModuleInstance
             If YSModuleAPI.RegistryName = "AttachmentRenamer" Then
                 Dim theErrorLine As Integer = 0
-                Dim myValue As Boolean
+                Dim cancelDefault As Boolean
                 WriteToLog("ElnetoGroup_ContextMenuAttachmentsClick", "ModuleName: " & YSModuleAPI.RegistryName, "Engine")
                 WriteToLog("ElnetoGroup_ContextMenuAttachmentsClick", "AttachmentSelectionCount: " & myAttachmentSelection.Count, "Engine")
 
-                Dim theAttachmentName As Microsoft.Office.Interop.Outlook.Attachment
-                Dim anAttachmentSelection As Integer
+                Dim theAttachment As Microsoft.Office.Interop.Outlook.Attachment
+                Dim attachmentIndex As Integer
                 ' Outlook collections are 1-based.
-                For anAttachmentSelection = 1 To myAttachmentSelection.Count
-                    theAttachmentName = myAttachmentSelection.Item(anAttachmentSelection)
-                    WriteToLog("ElnetoGroup_ContextMenuAttachmentsClick", "AttachmentSelectionName: " & theAttachmentName.FileName, "Engine")
+                For attachmentIndex = 1 To myAttachmentSelection.Count
+                    theAttachment = myAttachmentSelection.Item(attachmentIndex)
+                    WriteToLog("ElnetoGroup_ContextMenuAttachmentsClick", "AttachmentSelectionName: " & theAttachment.FileName, "Engine")
                     theErrorLine = 3
                     ' The file name goes to the module through this setting. It is written before
                     ' each action call, so each call sees the attachment of its own iteration.
-                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, YSModuleAPI.RegistryName, "AttachmentName", theAttachmentName.FileName)
+                    SaveSetting(CYSUtil.YSUtil_GetAppTitle, YSModuleAPI.RegistryName, "AttachmentName", theAttachment.FileName)
                     ' Action 3 is called once per selected attachment.
-                    YSModuleAPI.YSButtonAction(3, myValue)
-                    theAttachmentName = Nothing
+                    YSModuleAPI.YSButtonAction(3, cancelDefault)
+                    theAttachment = Nothing
                 Next
                 YSModuleAPI = Nothing
                 Exit For
@@ -513,8 +507,7 @@ ErrorHandler:
     Private Function IEngineAPI_YSRemoveHotkey(ByRef YSModule As Object, Optional ByRef hotkey As HookLibrary.KeyStroke = Nothing) As Integer Implements ElnetoInterfaceEngine.IEngineAPI.YSRemoveHotkey
         On Error GoTo ErrorHandler
         Dim YSModuleAPI As ElnetoInterfaceEngine.IModuleAPI = CType(YSModule, ElnetoInterfaceEngine.IModuleAPI)
-        Dim theRegistryName As String = YSModuleAPI.RegistryName
-        IEngineAPI_YSRemoveHotkey = RemoveHotkey(theRegistryName, hotkey)
+        IEngineAPI_YSRemoveHotkey = RemoveHotkey(YSModuleAPI.RegistryName, hotkey)
         WriteToLog("YSAddHotkey", "Removing hotkey for " & YSModuleAPI.RegistryName, "Engine")
         YSModuleAPI = Nothing
         Return IEngineAPI_YSRemoveHotkey

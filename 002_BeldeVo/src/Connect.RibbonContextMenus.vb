@@ -3,7 +3,6 @@ Imports Microsoft.Office.Core
 Imports ElnetoShared
 
 Partial Public Class Connect
-    Implements Extensibility.IDTExtensibility2, IRibbonExtensibility, ElnetoInterfaceEngine.IEngineAPI, ElnetoEngineInterface.ITutis
 
 #Region " Private Methods "
 
@@ -17,9 +16,8 @@ Partial Public Class Connect
         Dim ContextMenuFileName As String
         Dim file As Short
         Dim RibbonStart As String
-        Dim returnValue As String
         Dim RibbonEnd As String
-        Dim fileNumber As Integer
+        Dim fileIndex As Integer
         Dim RibbonContextMenus As String
         Dim currentLine As Long
         Dim QuoteChar As String
@@ -41,13 +39,12 @@ Partial Public Class Connect
 
             WriteToLog("AddContextMenus", "Starting in " & My.Application.Info.DirectoryPath, "Engine")
 
-            returnValue = ""
             RibbonContextMenus = ""
 
             ' Now go through all of the other files with ContextMenus in the name and add them together, as they appear
-            For fileNumber = 0 To ExplorerFiles.FileCount - 1
+            For fileIndex = 0 To ExplorerFiles.FileCount - 1
                 currentLine = 6
-                ContextMenuFileName = My.Application.Info.DirectoryPath & "\" & ExplorerFiles.FileName(fileNumber)
+                ContextMenuFileName = My.Application.Info.DirectoryPath & "\" & ExplorerFiles.FileName(fileIndex)
                 Dim ContextMenuFileNameNoExt As String = System.IO.Path.GetFileNameWithoutExtension(ContextMenuFileName)
                 WriteToLog("AddContextMenus", "Considering " & ContextMenuFileName, "Engine")
                 ' Start and End are skipped by name. Any other matching file is merged only if its
@@ -79,8 +76,8 @@ Partial Public Class Connect
 
             End If
 
-            WriteToLog("AddContextMenus", "XML: " & RibbonStart & returnValue & RibbonEnd, "Engine")
-            Return RibbonStart & returnValue & RibbonEnd
+            WriteToLog("AddContextMenus", "XML: " & RibbonStart & RibbonEnd, "Engine")
+            Return RibbonStart & RibbonEnd
 
         ElseIf RibbonID = "Microsoft.Outlook.Mail.Compose" Or RibbonID = "Microsoft.Outlook.Mail.Read" Then
 
@@ -97,13 +94,12 @@ Partial Public Class Connect
 
             WriteToLog("AddContextMenus", "Starting in " & My.Application.Info.DirectoryPath, "Engine")
 
-            returnValue = ""
             RibbonContextMenus = ""
 
             ' Now go through all of the other files with ContextMenu(s) in the name and add them together, as they appear
-            For fileNumber = 0 To RibbonFiles.FileCount - 1
+            For fileIndex = 0 To RibbonFiles.FileCount - 1
                 currentLine = 6
-                ContextMenuFileName = My.Application.Info.DirectoryPath & "\" & RibbonFiles.FileName(fileNumber)
+                ContextMenuFileName = My.Application.Info.DirectoryPath & "\" & RibbonFiles.FileName(fileIndex)
                 Dim ItemFileNameNoExt As String = System.IO.Path.GetFileNameWithoutExtension(ContextMenuFileName)
                 ' The "Ribbon*.xml" mask also matches the RibbonExplorer files, so names
                 ' containing "Explorer" are excluded and only compose/read fragments are merged.
@@ -130,8 +126,8 @@ Partial Public Class Connect
 
             End If
 
-            WriteToLog("AddContextMenus", "XML: " & RibbonStart & returnValue & RibbonEnd, "Engine")
-            Return RibbonStart & returnValue & RibbonEnd
+            WriteToLog("AddContextMenus", "XML: " & RibbonStart & RibbonEnd, "Engine")
+            Return RibbonStart & RibbonEnd
 
         Else
 

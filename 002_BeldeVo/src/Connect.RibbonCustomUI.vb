@@ -13,26 +13,6 @@ Imports System.Threading.Thread
 Imports System.ComponentModel
 
 Partial Public Class Connect
-    Implements Microsoft.Office.Core.IRibbonExtensibility
-
-#Region "Module-level Variables"
-    '---------------------------------------------------------------------------
-    '   Remember whether add-in is initialized when Ribbon is called
-    '---------------------------------------------------------------------------
-
-    '---------------------------------------------------------------------------
-    '   Indicates whether MAPI logon has completed.
-    '---------------------------------------------------------------------------
-
-    '---------------------------------------------------------------------------
-    '   All loaded modules (CModuleRecord items).
-    '---------------------------------------------------------------------------
-
-    '---------------------------------------------------------------------------
-    '   This Ribbon variable is used to refresh the Ribbon.
-    '---------------------------------------------------------------------------
-
-#End Region
 
     ''' <summary>
     ''' The tab label is changed to upper case only when Supplement.m_usingOutlook2013 is set, and
@@ -94,7 +74,7 @@ Partial Public Class Connect
         Dim ii As Integer
         Dim JustXML As String
         Dim FileNumber As Short
-        Dim yy As ElnetoInterfaceEngine.IModuleAPI
+        Dim YSModuleAPI As ElnetoInterfaceEngine.IModuleAPI
         Dim IsInspector As Boolean
         '---------------------------------------------------------------------------
         '   Outlook's ribboncontrols.txt file, which
@@ -173,9 +153,9 @@ Partial Public Class Connect
 
             ErrorLine = 5
 
-            Dim sfl As New CFileList
-            sfl.FileNameMask = "RibbonExplorer*.xml"
-            sfl.FolderName = My.Application.Info.DirectoryPath
+            Dim ExplorerFiles As New CFileList
+            ExplorerFiles.FileNameMask = "RibbonExplorer*.xml"
+            ExplorerFiles.FolderName = My.Application.Info.DirectoryPath
             WriteToLog("GetCustomUI", "Starting in " & My.Application.Info.DirectoryPath, "Engine")
             Dim Name As String
 
@@ -184,26 +164,26 @@ Partial Public Class Connect
             Dim FrontTabXML As String = ""
             ' Module preambles are appended after this opening tag, so they sit inside TabMail in
             ' module order.
-            Dim FrontTabPreamble1 As String = "      <tab idMso=""TabMail"">" & vbCrLf
+            Dim FrontTabPreamble As String = "      <tab idMso=""TabMail"">" & vbCrLf
             Dim FrontTabPostamble As String = "      </tab>" & vbCrLf
             ' Registry content is collected before the files, so front-tab XML from the registry
             ' precedes XML read from the *FrontTab* files.
             For ii = 0 To m_listOfAllModules.Count - 1
                 Dim CRec As CModuleRecord = DirectCast(m_listOfAllModules(ii), CModuleRecord)
                 ErrorLine = 14
-                yy = CRec.ModuleInstance
+                YSModuleAPI = CRec.ModuleInstance
                 ErrorLine = 15
                 ' The key is built from the module's RegistryName. For "URLButtons" it reads
                 ' "RibbonExplorerURLButtonsFrontTab" and then
                 ' "RibbonExplorerURLButtonsFrontTabPreamble". An empty value means the module adds
                 ' nothing to the front tab.
-                Dim FrontTabContent As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "RibbonExplorer" & yy.RegistryName & "FrontTab", "")
+                Dim FrontTabContent As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "RibbonExplorer" & YSModuleAPI.RegistryName & "FrontTab", "")
                 If FrontTabContent <> "" Then
                     FrontTabXML = FrontTabXML & FrontTabContent
                     IsInspector = True
-                    Dim FrontTabXMLPre As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "RibbonExplorer" & yy.RegistryName & "FrontTabPreamble", "")
+                    Dim FrontTabXMLPre As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "RibbonExplorer" & YSModuleAPI.RegistryName & "FrontTabPreamble", "")
                     If FrontTabXMLPre <> "" Then
-                        If yy.RegistryName = "URLButtons" Then  'don't let URL group be on Elneto tab
+                        If YSModuleAPI.RegistryName = "URLButtons" Then  'don't let URL group be on Elneto tab
                             Dim GroupName As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "URLButtons", "ToolbarGroupName", "")
                             If GroupName <> "" Then
                                 ' The preamble holds literal placeholder words. When the
@@ -220,14 +200,14 @@ Partial Public Class Connect
                             ' with that registry name adds one.
                             FrontTabPostamble = "        </group>" & vbCrLf & FrontTabPostamble
                         End If
-                        FrontTabPreamble1 = FrontTabPreamble1 & FrontTabXMLPre
+                        FrontTabPreamble = FrontTabPreamble & FrontTabXMLPre
                     End If
                 End If
-                yy = Nothing
+                YSModuleAPI = Nothing
             Next
-            For ii = 0 To sfl.FileCount - 1
+            For ii = 0 To ExplorerFiles.FileCount - 1
                 ErrorLine = 6
-                FileName = My.Application.Info.DirectoryPath & "\" & sfl.FileName(ii)
+                FileName = My.Application.Info.DirectoryPath & "\" & ExplorerFiles.FileName(ii)
                 Name = Path.GetFileNameWithoutExtension(FileName)
                 WriteToLog("GetCustomUI", "Considering " & FileName, "Engine")
                 ' The mask "RibbonExplorer*.xml" also matches the start and end files, which are
@@ -238,9 +218,8 @@ Partial Public Class Connect
                 ElseIf Name.Contains("ContextMenus") Then
                     FileNumber = FreeFile()
                     FileOpen(FileNumber, FileName, OpenMode.Input)
-                    Dim ContextXML_1 As String = InputString(FileNumber, LOF(FileNumber))
+                    ContextXML = ContextXML & InputString(FileNumber, LOF(FileNumber))
                     FileClose(FileNumber)
-                    ContextXML = ContextXML & ContextXML_1
                 ElseIf Name.Contains("FrontTab") Then
                     FileNumber = FreeFile()
                     FileOpen(FileNumber, FileName, OpenMode.Input)
@@ -249,14 +228,12 @@ Partial Public Class Connect
                     WriteToLog("GetCustomUI", "RAW Front Tab XML: " & FrontTabXML, "Engine")
                 Else
                     'Open Tab Individual Ribbon file
-                    Dim MiddleXML_1 As String
                     FileNumber = FreeFile()
                     FileOpen(FileNumber, FileName, OpenMode.Input)
-                    MiddleXML_1 = InputString(FileNumber, LOF(FileNumber))
-                    MiddleXML = MiddleXML & MiddleXML_1
+                    MiddleXML = MiddleXML & InputString(FileNumber, LOF(FileNumber))
                     FileClose(FileNumber)
                 End If
-                yy = Nothing
+                YSModuleAPI = Nothing
             Next
             ErrorLine = 8
             'Check for Elneto End file
@@ -281,7 +258,7 @@ Partial Public Class Connect
                 JustEndXML = JustEndXML.Replace("</customUI>", ContextXML)
             End If
             If FrontTabXML <> "" Then
-                FrontTabXML = FrontTabPreamble1 & FrontTabXML & FrontTabPostamble
+                FrontTabXML = FrontTabPreamble & FrontTabXML & FrontTabPostamble
                 WriteToLog("GetCustomUI", "Front Tab XML: " & FrontTabXML, "Engine")
                 ' The front tab is placed right after "<tabs>", ahead of the start file's own
                 ' tabs. If the start file has no "<tabs>" element, Replace finds nothing and the
@@ -302,7 +279,7 @@ Partial Public Class Connect
             'Open Elneto Start Individual Ribbon file
             Dim FileName As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "RibbonContactCustomizeFilePath", My.Application.Info.DirectoryPath & "\RibbonContactCustomize.xml")
 
-            'Check exist if file exists
+            'Check if file exists
             If Not My.Computer.FileSystem.FileExists(FileName) Then
                 Return JustXML 'Can't find Tab Individual Ribbon file.
             End If
@@ -316,11 +293,9 @@ Partial Public Class Connect
             ' complete customUI document. The path comes from the registry, with the file in the
             ' add-in folder as the default.
             MiddleXML = InputString(FileNumber, LOF(FileNumber))
-            Dim JustEndXML As String
-            JustEndXML = ""
             FileClose(FileNumber)
-            WriteToLog("GetCustomUI", "XML: " & JustXML & MiddleXML & JustEndXML, "Engine")
-            Return JustXML & MiddleXML & JustEndXML
+            WriteToLog("GetCustomUI", "XML: " & JustXML & MiddleXML, "Engine")
+            Return JustXML & MiddleXML
         ElseIf RibbonID = "Microsoft.Outlook.DistributionList" Then
             '---------------------------------------------------------------------------
             ' IF MISSING, JUST RETURN BLANK
@@ -330,7 +305,7 @@ Partial Public Class Connect
             'Open Elneto Start Individual Ribbon file
             Dim FileName As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "RibbonDistListCustomizeFilePath", My.Application.Info.DirectoryPath & "\RibbonDistListCustomize.xml")
 
-            'Check exist if file exists
+            'Check if file exists
             If Not My.Computer.FileSystem.FileExists(FileName) Then
                 Return JustXML 'Can't find Tab Individual Ribbon file.
             End If
@@ -343,11 +318,9 @@ Partial Public Class Connect
             ' As for contacts, this file must be a complete customUI document, since nothing is
             ' added around it.
             MiddleXML = InputString(FileNumber, LOF(FileNumber))
-            Dim JustEndXML As String
-            JustEndXML = ""
             FileClose(FileNumber)
-            WriteToLog("GetCustomUI", "XML: " & JustXML & MiddleXML & JustEndXML, "Engine")
-            Return JustXML & MiddleXML & JustEndXML
+            WriteToLog("GetCustomUI", "XML: " & JustXML & MiddleXML, "Engine")
+            Return JustXML & MiddleXML
         ElseIf RibbonID = "Microsoft.Outlook.MeetingRequest.Send" Then
             '---------------------------------------------------------------------------
             'Cannot edit when double-clicked request on calendar (only when open schedule)
@@ -366,22 +339,22 @@ Partial Public Class Connect
             'Open Elneto Start Individual Ribbon file
             Dim FileName As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "RibbonAppointmentCustomizeFilePath", My.Application.Info.DirectoryPath & "\RibbonAppointmentCustomize.xml")
 
-            'Check exist if file exists
+            'Check if file exists
             If Not My.Computer.FileSystem.FileExists(FileName) Then
                 Return JustXML 'Can't find Tab Individual Ribbon file.
             End If
 
-            Dim xx As Microsoft.Office.Interop.Outlook.Inspector
+            Dim activeInspector As Microsoft.Office.Interop.Outlook.Inspector
             ' The active inspector is read only to log the item type. Without an active inspector,
             ' there is no item, and the type is logged as "Nothing".
-            xx = m_olApp.ActiveInspector
-            Dim itm As Object = If(xx Is Nothing, Nothing, xx.CurrentItem)
+            activeInspector = m_olApp.ActiveInspector
+            Dim itm As Object = If(activeInspector Is Nothing, Nothing, activeInspector.CurrentItem)
             WriteToLog("GetCustomUI", "Inspector Type: " & OutlookTypeName(itm), "Engine")
 
             ' Both COM references are released right away so the add-in does not keep the item or
             ' inspector alive.
             YSUtil_DestroyComObject(itm)
-            YSUtil_DestroyComObject(xx)
+            YSUtil_DestroyComObject(activeInspector)
             itm = Nothing
 
             'Open the individual file.
@@ -390,11 +363,9 @@ Partial Public Class Connect
             JustXML = ""
             Dim MiddleXML As String
             MiddleXML = InputString(FileNumber, LOF(FileNumber))
-            Dim JustEndXML As String
-            JustEndXML = ""
             FileClose(FileNumber)
-            WriteToLog("GetCustomUI", "XML: " & JustXML & MiddleXML & JustEndXML, "Engine")
-            Return JustXML & MiddleXML & JustEndXML
+            WriteToLog("GetCustomUI", "XML: " & JustXML & MiddleXML, "Engine")
+            Return JustXML & MiddleXML
         ElseIf RibbonID = "Microsoft.Outlook.Task" Then
             '--------------------------------------------------------------------
             ' No custom Ribbon for task inspectors
@@ -460,31 +431,31 @@ Partial Public Class Connect
             Dim FrontTabXML As String = ""
             Dim FrontTabXMLFile As String
             'Get our edited template front tab. Set with Update initial set.
-            Dim FrontTabPreamble1 As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "FrontTabPreamble", "      <tab idMso=""TabNewMailMessage"">" & vbCrLf & "        <group id=""ElnetoGroupFront"" label=""Elneto Software Add-Ins""" & vbCrLf & _
+            Dim FrontTabPreamble As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "FrontTabPreamble", "      <tab idMso=""TabNewMailMessage"">" & vbCrLf & "        <group id=""ElnetoGroupFront"" label=""Elneto Software Add-Ins""" & vbCrLf & _
             "               insertBeforeMso = ""GroupClipboard""" & vbCrLf & _
             "               getVisible=""ElnetoGroup_GetVisible"">" & vbCrLf)
             ' Closes the one group and one tab that the preamble opens.
             Dim FrontTabPostamble As String = "        </group>" & vbCrLf & "      </tab>" & vbCrLf
             Dim ReadTabXML As String = ""
-            Dim FrontTabPreamble3 As String = "      <tab idMso=""TabReadMessage"">" & vbCrLf
-            Dim FrontTabPreamble4 As String = "      </tab>" & vbCrLf
+            Dim ReadTabPreamble As String = "      <tab idMso=""TabReadMessage"">" & vbCrLf
+            Dim ReadTabPostamble As String = "      </tab>" & vbCrLf
             For ii = 0 To m_listOfAllModules.Count - 1
                 Dim CRec As CModuleRecord = DirectCast(m_listOfAllModules(ii), CModuleRecord)
                 ErrorLine = 14
-                yy = CRec.ModuleInstance
+                YSModuleAPI = CRec.ModuleInstance
                 ' Per-module files are named from RegistryName. For "URLButtons" they are
                 ' RibbonURLButtonsFrontTab.xml (compose only), RibbonURLButtonsFrontTabRead.xml
                 ' (other ribbons), RibbonURLButtons.xml and RibbonURLButtonsContextMenus.xml. Each
                 ' is optional, and module order sets the order of concatenation.
                 If RibbonID = "Microsoft.Outlook.Mail.Compose" Then
                     ErrorLine = 15
-                    Dim FrontTabContent As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "Ribbon" & yy.RegistryName & "FrontTab", "")
+                    Dim FrontTabContent As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "Ribbon" & YSModuleAPI.RegistryName & "FrontTab", "")
                     If FrontTabContent <> "" Then
                         FrontTabXML = FrontTabXML & FrontTabContent
                         IsInspector = True
-                        Dim FrontTabXMLPre As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "Ribbon" & yy.RegistryName & "FrontTabPreamble", "")
+                        Dim FrontTabXMLPre As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "Ribbon" & YSModuleAPI.RegistryName & "FrontTabPreamble", "")
                         If FrontTabXMLPre <> "" Then
-                            If yy.RegistryName = "URLButtons" Then  'don't let URL group be on Elneto tab
+                            If YSModuleAPI.RegistryName = "URLButtons" Then  'don't let URL group be on Elneto tab
                                 Dim GroupName As String = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "URLButtons", "ToolbarGroupName", "")
                                 If GroupName <> "" Then
                                     FrontTabXMLPre = FrontTabXMLPre.Replace("ToolbarGroupName", GroupName)
@@ -499,13 +470,13 @@ Partial Public Class Connect
                             ' modules define one, the last module in m_listOfAllModules wins. The
                             ' postamble still closes one group and one tab, so any preamble must
                             ' open exactly that.
-                            FrontTabPreamble1 = FrontTabXMLPre
+                            FrontTabPreamble = FrontTabXMLPre
                         End If
                     End If
                 End If
                 ErrorLine = 16
                 If RibbonID = "Microsoft.Outlook.Mail.Compose" Then
-                    FrontTabXMLFile = My.Application.Info.DirectoryPath & "\Ribbon" & yy.RegistryName & "FrontTab.xml"
+                    FrontTabXMLFile = My.Application.Info.DirectoryPath & "\Ribbon" & YSModuleAPI.RegistryName & "FrontTab.xml"
                     If My.Computer.FileSystem.FileExists(FrontTabXMLFile) Then
                         'None of the module files is required; the presence of any of them
                         ' makes this an inspector with a toolbar.
@@ -518,7 +489,7 @@ Partial Public Class Connect
                 Else
                     ' Read-side front tab content is wrapped only in a TabReadMessage tab, with no
                     ' group, so the file has to supply its own group element.
-                    FrontTabXMLFile = My.Application.Info.DirectoryPath & "\Ribbon" & yy.RegistryName & "FrontTabRead.xml"
+                    FrontTabXMLFile = My.Application.Info.DirectoryPath & "\Ribbon" & YSModuleAPI.RegistryName & "FrontTabRead.xml"
                     If My.Computer.FileSystem.FileExists(FrontTabXMLFile) Then
                         FileNumber = FreeFile()
                         FileOpen(FileNumber, FrontTabXMLFile, OpenMode.Input)
@@ -528,7 +499,7 @@ Partial Public Class Connect
                     End If
                 End If
                 ErrorLine = 18
-                FileName = My.Application.Info.DirectoryPath & "\Ribbon" & yy.RegistryName & ".xml"
+                FileName = My.Application.Info.DirectoryPath & "\Ribbon" & YSModuleAPI.RegistryName & ".xml"
                 WriteToLog("GetCustomUI", "Loading " & FileName, "Engine")
                 If Not My.Computer.FileSystem.FileExists(FileName) Then
                     WriteToLog("GetCustomUI", "Information: " & FileName & " not found...skipping it", "Engine")
@@ -541,7 +512,7 @@ Partial Public Class Connect
                 End If
                 ErrorLine = 19
                 'Note: assumes only one Context file per module
-                Dim ContextMenuFilePath As String = My.Application.Info.DirectoryPath & "\Ribbon" & yy.RegistryName & "ContextMenus.xml"
+                Dim ContextMenuFilePath As String = My.Application.Info.DirectoryPath & "\Ribbon" & YSModuleAPI.RegistryName & "ContextMenus.xml"
                 If My.Computer.FileSystem.FileExists(ContextMenuFilePath) Then
                     FileNumber = FreeFile()
                     FileOpen(FileNumber, ContextMenuFilePath, OpenMode.Input)
@@ -549,7 +520,7 @@ Partial Public Class Connect
                     FileClose(FileNumber)
                     IsInspector = True
                 End If
-                yy = Nothing
+                YSModuleAPI = Nothing
             Next
             'Check for Elneto End file
             ErrorLine = 20
@@ -577,13 +548,13 @@ Partial Public Class Connect
             End If
             If RibbonID = "Microsoft.Outlook.Mail.Compose" Then
                 If FrontTabXML <> "" Then
-                    FrontTabXML = FrontTabPreamble1 & FrontTabXML & FrontTabPostamble
+                    FrontTabXML = FrontTabPreamble & FrontTabXML & FrontTabPostamble
                     JustStartXML = JustStartXML.Replace("<tabs>", "<tabs>" & vbCrLf & FrontTabXML & vbCrLf)
                     IsInspector = True
                 End If
             Else
                 If ReadTabXML <> "" Then
-                    ReadTabXML = FrontTabPreamble3 & ReadTabXML & FrontTabPreamble4
+                    ReadTabXML = ReadTabPreamble & ReadTabXML & ReadTabPostamble
                     JustStartXML = JustStartXML.Replace("<tabs>", "<tabs>" & vbCrLf & ReadTabXML & vbCrLf)
                     IsInspector = True
                 End If

@@ -11,7 +11,6 @@ Imports Microsoft.VisualBasic.FileIO
 Imports ElnetoShared
 
 Partial Public Class Connect
-    Implements Extensibility.IDTExtensibility2, Microsoft.Office.Core.IRibbonExtensibility, ElnetoInterfaceEngine.IEngineAPI, ElnetoEngineInterface.ITutis
 
     ''' <summary>
     ''' Each module's saved state is read before it is disabled and written back afterwards. The
@@ -34,7 +33,7 @@ Partial Public Class Connect
         ' An empty list skips the loop, and the window is still hidden.
         For i = 0 To m_listOfAllModules.Count - 1
             'Unload the module
-            theModuleInstance = CType(CType(m_listOfAllModules.Item(i), CModuleRecord).ModuleInstance, ElnetoInterfaceEngine.IModuleAPI)
+            theModuleInstance = CType(m_listOfAllModules.Item(i), CModuleRecord).ModuleInstance
 
             ' A module with no saved value reads as "False" and is written back as False. Stored
             ' text that CBool cannot convert raises into the error routine before the module is
@@ -79,7 +78,7 @@ Err_Routine:
 
         ' With Option Strict Off the Boolean is widened to Integer, so success returns -1 and
         ' failure 0, not 1 and 0.
-        IEngineAPI_YSDisableModule = CBool(DisableOneModule(theModuleName))
+        IEngineAPI_YSDisableModule = DisableOneModule(theModuleName)
 
     End Function
 

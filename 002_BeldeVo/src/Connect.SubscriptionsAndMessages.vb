@@ -17,16 +17,7 @@ Imports ElnetoTimers
 Imports Outlook = Microsoft.Office.Interop.Outlook
 #End Region ' Imports
 Partial Public Class Connect
-    Implements IDTExtensibility2
-    Implements IRibbonExtensibility
-    Implements ElnetoInterfaceEngine.IEngineAPI
-    Implements ElnetoEngineInterface.ITutis
 
-#Region "Datatypes"
-#Region "Private Fields"
-
-#End Region ' Private Fields
-#End Region ' Datatypes
 #Region "Methods"
 
 #Region "Supporting"
@@ -600,7 +591,6 @@ ErrorHandler:
         theCFolder = Nothing
         theSession = Nothing
 
-Exit_Function:
         Exit Function
 
 ErrorHandler:
@@ -683,7 +673,6 @@ ErrorHandler:
 
         Dim i As Integer
         Dim theSubscription As CSubscription
-        Dim o As Object
 
         If moduleRegistryName = "EngineQueue" Then
             For i = 0 To m_listOfSubscribers.Count - 1
@@ -706,28 +695,23 @@ ErrorHandler:
                     Select Case arrStr(1).Trim
                         Case "Status:Processing"
                             theSubscription.Status = "Processing"
-                            o = theSubscription
-                            m_listOfSubscribers.Item(i) = o
+                            m_listOfSubscribers.Item(i) = theSubscription
                             MoveEmailQueuetoProcessing(arrStr(2).Trim)
                         Case "Status:Busy"
                             theSubscription.Status = "Busy"
-                            o = theSubscription
-                            m_listOfSubscribers.Item(i) = o
+                            m_listOfSubscribers.Item(i) = theSubscription
                         Case "Status:Ready"
                             theSubscription.Status = "Ready"
-                            o = theSubscription
-                            m_listOfSubscribers.Item(i) = o
+                            m_listOfSubscribers.Item(i) = theSubscription
                         Case "Status:Done"
                             theSubscription.Status = "Done"
-                            o = theSubscription
-                            m_listOfSubscribers.Item(i) = o
+                            m_listOfSubscribers.Item(i) = theSubscription
                             MoveEmailProcessingToHistory(arrStr(2).Trim, arrStr(3).Trim)
                         Case "Status:Error"
                             ' An error report still marks the subscriber "Done". The event's own
                             ' status comes from the fourth part of the message.
                             theSubscription.Status = "Done"
-                            o = theSubscription
-                            m_listOfSubscribers.Item(i) = o
+                            m_listOfSubscribers.Item(i) = theSubscription
                             MoveEmailProcessingToHistory(arrStr(2).Trim, arrStr(3).Trim)
                     End Select
                 End If

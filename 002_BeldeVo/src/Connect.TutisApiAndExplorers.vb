@@ -10,14 +10,6 @@ Imports ElnetoRegistration
 Imports ElnetoShared
 
 Partial Public Class Connect
-    Implements Extensibility.IDTExtensibility2
-    Implements Microsoft.Office.Core.IRibbonExtensibility
-    Implements IEngineAPI
-    Implements ElnetoEngineInterface.ITutis
-
-#Region "Fields"
-    'Toolbar Explorers
-#End Region 'Fields
 
 #Region "Methods"
     Private Function OnStartupCompleteInitialize() As Boolean
@@ -72,7 +64,7 @@ Partial Public Class Connect
                             WriteToLog("LoadOneModule", "Started " & oYSModule.FriendlyName & " (v" & oYSModule.Version & ")", "Engine")
                             oYSModule.YSExplorerOpen(m_olApp.ActiveExplorer)
                         Else
-                            CYSUtil.YSUtil_MsgBox("Error occurred.  Module " & oYSModule.FriendlyName & " failed to startup", CType(0, MsgBoxResult), "")
+                            CYSUtil.YSUtil_MsgBox("Error occurred.  Module " & oYSModule.FriendlyName & " failed to startup", MsgBoxStyle.OkOnly, "")
                             SaveSetting(CYSUtil.YSUtil_GetAppTitle, "ElnetoSoftware", oYSModule.RegistryName, CStr(False))
                             oModuleRecord.Enabled = False
                         End If
@@ -158,7 +150,7 @@ Partial Public Class Connect
 
 L0:
         MsgBox("Error occurred at line " & CStr(iLineNumber) & ".  Reason: " & Err.Description, vbOKOnly, "ElnetoSoftware.OnStartupCompleteInitialize")
-        CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(iLineNumber) & ".  Reason: " & Err.Description, CType(0, MsgBoxResult), "ElnetoSoftware.OnStartupCompleteInitialize")
+        CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(iLineNumber) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ElnetoSoftware.OnStartupCompleteInitialize")
     End Function
 
     'Notifies modules that they should populate some interface items of the an explorer
@@ -185,7 +177,7 @@ L0:
         ' notified and the result is False.
         Return True
 L0:
-        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, CType(0, MsgBoxResult), "ElnetoSoftware.NotifyModulesOfNewInspector")
+        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ElnetoSoftware.NotifyModulesOfNewInspector")
     End Function
 
     Public Function DecryptBase64(ByVal key As String) As String _
@@ -384,7 +376,7 @@ L1:
 
         Exit Function
 L0:
-        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, CType(0, MsgBoxResult), "ElnetoSoftware.YSDisableModule")
+        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ElnetoSoftware.YSDisableModule")
     End Function
 
     ''' <summary>
@@ -437,7 +429,6 @@ L0:
         If z_explorer1 Is Nothing Then
             z_explorer1 = Explorer
             explorerSlot = 1
-            m_mapNewExplorerItems = True
         ElseIf z_explorer2 Is Nothing Then
             z_explorer2 = Explorer
             explorerSlot = 2
@@ -482,16 +473,16 @@ L0:
         WriteToLog("ExplorerClose", "Close called for explorer with caption '" & olExplorer.Caption & "'", "Engine")
         m_explorersCount -= 1
         WriteToLog("ExplorerClose", CStr(m_explorersCount) & " explorers left", "Engine")
-        Dim explorerInspectorsRemain As Boolean
-        explorerInspectorsRemain = False
+        Dim noWindowsRemain As Boolean
+        noWindowsRemain = False
         Dim inspectors As Outlook.Inspectors
         inspectors = m_olApp.Inspectors
         ' Cleanup runs only once no explorers and no inspectors remain open.
         If m_explorersCount = 0 And inspectors.Count = 0 Then
-            explorerInspectorsRemain = True
+            noWindowsRemain = True
         End If
         inspectors = Nothing
-        If explorerInspectorsRemain = True Then
+        If noWindowsRemain = True Then
             WriteToLog("ExplorerClose", "Calling cleanup", "Engine")
             Cleanup()
         End If
@@ -610,7 +601,7 @@ L0:
         newButton = Nothing
         Exit Function
 L0:
-        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, CType(0, MsgBoxResult), "ElnetoSoftware.YSAddMenuExplorer")
+        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ElnetoSoftware.YSAddMenuExplorer")
 
     End Function
 
@@ -630,7 +621,7 @@ L0:
         Dim subMenu As Office.CommandBarPopup
 
         Dim iLine As Integer
-        Dim lParentId As Integer
+        Dim controlId As Integer
         iLine = 2
         subMenu = FindExplorerMenu(Explorer, menuName)
 
@@ -639,19 +630,19 @@ L0:
             iLine = 14
             ' Zero means match by tooltip prefix. The three texts below switch the search to an id
             ' comparison instead.
-            lParentId = 0       ' Handles localized versions
+            controlId = 0       ' Handles localized versions
             Select Case newToolTipText
                 Case "&Reply"
-                    lParentId = 354 'Office 2010
+                    controlId = 354 'Office 2010
                 Case "Reply to A&ll"
-                    lParentId = 355 'Office 2010
+                    controlId = 355 'Office 2010
                 Case "For&ward"
-                    lParentId = 356 'Office 2010
+                    controlId = 356 'Office 2010
             End Select
             For x = 1 To subMenu.Controls.Count
                 iLine = 16
-                If lParentId Then
-                    If subMenu.Controls(x).Id = lParentId Then
+                If controlId Then
+                    If subMenu.Controls(x).Id = controlId Then
                         AddMenuExplorer = CType(subMenu.Controls(x), Office.CommandBarButton)
                         Exit For
                     End If
@@ -676,7 +667,7 @@ L0:
 L0:
         Dim sErr As String
         sErr = Err.Description
-        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & sErr, CType(0, MsgBoxResult), "ElnetoSoftware.AddMenuExplorer")
+        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & sErr, MsgBoxStyle.OkOnly, "ElnetoSoftware.AddMenuExplorer")
         WriteToLog("ElnetoSoftware.AddMenuExplorer", "Error occurred adding menu item.  Last line number: " & CStr(iLine) & "; Reason: " & sErr, "Engine")
         Err.Clear()
         subMenu = Nothing

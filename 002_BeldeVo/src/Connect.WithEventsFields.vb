@@ -20,10 +20,6 @@ Imports Redemption
 
 
 Partial Public Class Connect
-  Implements Extensibility.IDTExtensibility2
-  Implements Microsoft.Office.Core.IRibbonExtensibility
-  Implements ElnetoInterfaceEngine.IEngineAPI
-  Implements ElnetoEngineInterface.ITutis
 #Region "Private Variables"
   Private WithEvents m_waitingOnItemLoadingTimer As ElnetoTimers.COutlookTimer
   ''' <summary>
@@ -206,6 +202,7 @@ Partial Public Class Connect
   Private WithEvents z_explorerMenu12 As Microsoft.Office.Core.CommandBarButton
   Private WithEvents z_explorerMenu13 As Microsoft.Office.Core.CommandBarButton
   ''' <summary>
+  ''' Remember whether add-in is initialized when Ribbon is called.
   ''' This flag starts as False for every new instance of the add-in. Dim at class level declares a
   ''' private field.
   ''' </summary>

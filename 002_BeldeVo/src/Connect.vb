@@ -39,6 +39,7 @@ Partial Public Class Connect
     Private m_addInInstance As Office.COMAddIn
     Private m_connectMode As Extensibility.ext_ConnectMode
     Private m_fastShutdownSupported As Boolean
+    ' Indicates whether MAPI logon has completed.
     Private m_mapiLogonComplete As Boolean
     Private m_waitingOnItemLoading As Boolean
     Private m_waitingOnItemLoadingTimerInterval As Integer
@@ -58,7 +59,7 @@ Partial Public Class Connect
     ''' <summary>
     ''' These lists are also zero-based ObjectModel collections.
     ''' </summary>
-    Private m_listOfAllModules As Collection(Of Object)
+    Private m_listOfAllModules As Collection(Of Object) ' All loaded modules (CModuleRecord items).
     Private m_listOfWordButtons As Collection(Of Object)
     Private m_listOfWordMenus As Collection(Of Object)
     Private m_listOfHotkeys As Collection(Of Object)
@@ -85,6 +86,7 @@ Partial Public Class Connect
     ''' </summary>
     Private Const m_hotkeyDuplicateIgnoreMs As Integer = 500
     ''' <summary>
+    ''' This Ribbon variable is used to refresh the Ribbon.
     ''' Office supplies this object only through the customUI onLoad callback. It stays Nothing
     ''' until that callback has run.
     ''' </summary>
