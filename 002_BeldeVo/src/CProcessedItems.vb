@@ -25,8 +25,8 @@ Public Class CProcessedItems
 
         ' Unknown and delete events are never recorded. Read events are recorded, but Exists
         ' always returns False for them.
-        If CInt(currentEventSelector) = CInt(EventSelectorType.ysEventSelectorOfUnknown) Or
-            CInt(currentEventSelector) = CInt(EventSelectorType.ysEventSelectorOfDeleteItem) Then
+        If currentEventSelector = EventSelectorType.ysEventSelectorOfUnknown Or
+            currentEventSelector = EventSelectorType.ysEventSelectorOfDeleteItem Then
             Exit Sub
         End If
 
@@ -96,9 +96,9 @@ LocalError:
         On Error GoTo LocalError
 
         ' Read events are excluded here even though Add records them.
-        If CInt(currentEventSelector) = CInt(EventSelectorType.ysEventSelectorOfUnknown) Or
-            CInt(currentEventSelector) = CInt(EventSelectorType.ysEventSelectorOfDeleteItem) Or
-            CInt(currentEventSelector) = CInt(EventSelectorType.ysEventSelectorOfReadItem) Then
+        If currentEventSelector = EventSelectorType.ysEventSelectorOfUnknown Or
+            currentEventSelector = EventSelectorType.ysEventSelectorOfDeleteItem Or
+            currentEventSelector = EventSelectorType.ysEventSelectorOfReadItem Then
             Exists = False
             Exit Function
 

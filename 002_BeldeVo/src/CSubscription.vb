@@ -113,7 +113,6 @@ Public Class CSubscription
         Dim folder As CFolder
         For i As Integer = 0 To m_list.Count - 1
             folder = m_list.Item(i)
-            Dim thefolder As String = folder.Name
             ' Unusual ids are only logged here. The comparison below still runs with them.
             If folderEntryId.StartsWith("0") = False Then WriteToLog("IsOnList", "Error occurred.  Short Term Entry Id passed in and being compared: " & folderEntryId)
             If folder.EntryId.StartsWith("0") = False Then WriteToLog("IsOnList", "Error occurred.  Short Term Entry Id is being compared: " & folder.EntryId)
@@ -382,13 +381,13 @@ L0:
 
         'figure out if its email, contact, task etc...the AppointmentItem type uses lastModificationTime for creation time ...
         'actually creation time...it changes when the item get modified
-        Dim bUsingCreated As Boolean
+        Dim useReceivedTime As Boolean
         ' Only folders whose default type is mail filter on ReceivedTime. Every other folder
         ' filters on LastModificationTime, so edits to an item make it qualify again.
-        If olFolder.DefaultItemType = Outlook.OlItemType.olMailItem Then bUsingCreated = True Else bUsingCreated = False
+        If olFolder.DefaultItemType = Outlook.OlItemType.olMailItem Then useReceivedTime = True Else useReceivedTime = False
         'we know these when ust added...considered "newly added...AND...the folder has only created, no modified times
         'actually not caught for appointmentitems but not going in there for now...
-        If bUsingCreated = True Then
+        If useReceivedTime = True Then
             ' The "ddddd h:mm tt" format is the short date plus hours and minutes with no seconds.
             ' The Restrict filter is therefore only as fine as a minute, and the full-precision
             ' tests in the loop below do the exact filtering. Example: if lastReceivedTime is
@@ -522,7 +521,7 @@ L2:
         'we'll create the value first and set it to True, then any subsequent usage and it will not be in the registry, the resultof GetSetting will BE BOOLEAN
         'BUT WE MUST CONVERT IT BACK TO BOOLEAN...rats further, we HAVE to convert to string first, as it appears you can ONLY CBool(goodBOOL:=string)...dunno.
         'even if the value ends (up) being a string!!!
-        Dim criteria2 As String
+        Dim criteria As String
         ' This setting is read from the shared "ElnetoSoftware" section, not the subscriber's
         ' own section, so it applies to every subscriber. It defaults to True. A stored value that
         ' CBool cannot parse raises an error and ends up at L0.
@@ -530,12 +529,12 @@ L2:
         If useReceivedTime = True Then
             ' The same minute-level rounding applies here. The loop below narrows it with exact
             ' times.
-            criteria2 = "[ReceivedTime] >= '" & Format(lastReceivedTime, "ddddd h:mm tt") & "'"
+            criteria = "[ReceivedTime] >= '" & Format(lastReceivedTime, "ddddd h:mm tt") & "'"
         Else
-            criteria2 = "[LastModificationTime] >= '" & Format(lastReceivedTime, "ddddd h:mm tt") & "'"
+            criteria = "[LastModificationTime] >= '" & Format(lastReceivedTime, "ddddd h:mm tt") & "'"
         End If
         iErr = 8
-        olItems = olFolder.Items.Restrict(criteria2)
+        olItems = olFolder.Items.Restrict(criteria)
         iErr = 10
 
 

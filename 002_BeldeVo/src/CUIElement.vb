@@ -6,14 +6,14 @@ Public Class CUIElement
     Private m_elementIndex As Integer
     Private m_tooltip As String
     Private m_naturalLanguageTooltip As String
-    Private m_hook As KeyStroke
+    Private m_hotkey As KeyStroke
     Private m_isOverrideButton As Boolean
     Private m_isOverrideMenu As Boolean
     Private m_tag As String
 
     ' legacy
-    Private m_forcopy_buttonFileName As String
-    Private m_forcopy_buttonCaption As String
+    Private m_buttonFileName As String
+    Private m_buttonCaption As String
 
     Private Sub Class_Initialize_Renamed()
     End Sub
@@ -62,10 +62,10 @@ Public Class CUIElement
 
     Public Property Hotkey() As KeyStroke
         Get
-            Hotkey = m_hook
+            Hotkey = m_hotkey
         End Get
         Set(value As KeyStroke)
-            m_hook = value
+            m_hotkey = value
         End Set
     End Property
 
@@ -80,19 +80,19 @@ Public Class CUIElement
 
     Public Property ButtonFileName() As String
         Get
-            ButtonFileName = m_forcopy_buttonFileName
+            ButtonFileName = m_buttonFileName
         End Get
         Set(value As String)
-            m_forcopy_buttonFileName = value
+            m_buttonFileName = value
         End Set
     End Property
 
     Public Property ButtonCaption() As String
         Get
-            ButtonCaption = m_forcopy_buttonCaption
+            ButtonCaption = m_buttonCaption
         End Get
         Set(value As String)
-            m_forcopy_buttonCaption = value
+            m_buttonCaption = value
         End Set
     End Property
 End Class

@@ -193,7 +193,7 @@ L0:
         Dim i As Integer
         Dim count As Integer = 0
         Dim olItem As Object
-        Dim isFirstOne As Boolean
+        Dim haveItem As Boolean
 
         i = 2
 
@@ -234,12 +234,12 @@ L0:
                         i = 12
                         olItem = thisSubscription.FindFirstItem(olNamespace)
                         i = 12
-                        isFirstOne = False
+                        haveItem = False
                         If olItem IsNot Nothing Then
-                            isFirstOne = True
+                            haveItem = True
                         End If
 
-                        While isFirstOne
+                        While haveItem
                             i = 14
                             Call WriteToLog("ProcessSubscriptions", _
                                             "Processing event ItemsAdd with " & olItem.subject, _
@@ -274,9 +274,9 @@ L0:
                             ' Stops on the last item or on shutdown. Shutdown is checked only
                             ' between items.
                             If olItem Is Nothing Then
-                                isFirstOne = False
+                                haveItem = False
                             ElseIf m_shuttingDown Then
-                                isFirstOne = False
+                                haveItem = False
                             End If
                         End While
                     End If

@@ -89,26 +89,20 @@ Friend Module Global_Renamed
     Private Declare Ansi Function FileTimeToLocalFileTime Lib "kernel32" (ByRef lpFileTime As FILETIME, ByRef lpLocalFileTime As FILETIME) As Integer
 
     Public Function GetVersion() As String
-        Dim theVersion As String
         ' Reports AssemblyVersion ("8.2.*", with build and revision generated at compile time),
         ' not AssemblyFileVersion.
-        theVersion = My.Application.Info.Version.ToString
-        Return theVersion
+        Return My.Application.Info.Version.ToString
     End Function
 
     Public Function GetMajorMinorPlusVersion() As String
-        Dim theVersion As String
         ' For an assembly version of 8.2.x.y this returns "8.2.0", whatever the build and
         ' revision.
-        theVersion = My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & ".0"
-        Return theVersion
+        Return My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & ".0"
     End Function
 
     Public Function GetMajorVersion() As String
-        Dim theVersion As String
         ' The Integer is converted to a String implicitly under Option Strict Off, e.g. "8".
-        theVersion = My.Application.Info.Version.Major
-        Return theVersion
+        Return My.Application.Info.Version.Major
     End Function
 
     Public Function GetEXEPathAndName() As String
@@ -171,7 +165,7 @@ L0:
         Call FileTimeToSystemTime(myUTCFileTime, theSystemTime)
         Dim theUTCDate As Date
         Call SystemTimeToDate(theSystemTime, theUTCDate)
-        LocalTimeToUTC = CDate(theUTCDate)
+        LocalTimeToUTC = theUTCDate
     End Function
     Public Function UTCToLocalTime(ByVal theDate As Date) As Date
         Dim theSystemTime As SYSTEMTIME
@@ -181,9 +175,9 @@ L0:
         Call SystemTimeToFileTime(theSystemTime, myFileTime)
         Call FileTimeToLocalFileTime(myFileTime, myLocalFileTime)
         Call FileTimeToSystemTime(myLocalFileTime, theSystemTime)
-        Dim theUTCDate As Date
-        Call SystemTimeToDate(theSystemTime, theUTCDate)
-        UTCToLocalTime = CDate(theUTCDate)
+        Dim theLocalDate As Date
+        Call SystemTimeToDate(theSystemTime, theLocalDate)
+        UTCToLocalTime = theLocalDate
     End Function
 
     Private Sub m_listOfSubscribers_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles m_listOfSubscribers.CollectionChanged

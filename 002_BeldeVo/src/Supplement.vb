@@ -49,22 +49,22 @@ Friend Module Supplement
     ''' inserted at index 1; an empty list just gets Add.
     ''' </summary>
     Public Sub AddToListInSortedOrder(theList As Collection(Of Object), moduleRecord As CModuleRecord)
-        Dim moduleInstance As CModuleRecord
+        Dim listedRecord As CModuleRecord
         Dim idx As Integer
         Dim inserted As Boolean
 
         inserted = False
         For idx = 0 To theList.Count - 1
  
-            moduleInstance = theList.Item(idx)
-            If moduleRecord.ModuleInstance.FriendlyName < moduleInstance.ModuleInstance.FriendlyName Then
+            listedRecord = theList.Item(idx)
+            If moduleRecord.ModuleInstance.FriendlyName < listedRecord.ModuleInstance.FriendlyName Then
                 theList.Insert(idx, moduleRecord)
-                moduleInstance = Nothing
+                listedRecord = Nothing
                 inserted = True
                 Exit For
             End If
 
-            moduleInstance = Nothing
+            listedRecord = Nothing
         Next
 
         If Not inserted Then
@@ -107,13 +107,13 @@ Friend Module Supplement
         '
         '   '90' is an arbitary default chosen to avoid immediate automatic updates.
         '
-        daysBetweenChecks = GetSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "UpdateFrequencyInDays", CStr(90))
+        daysBetweenChecks = GetSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "UpdateFrequencyInDays", CStr(m_updateFrequencyInDays))
 
         ' With the default 90 days, a check stamped today keeps exiting here for the next 89 days.
         ' On day 90 the sum equals today, the test fails and the stamp is renewed. lastCheck was
         ' written with CStr(Date) and is parsed back implicitly, so both sides use the current
         ' culture's date format.
-        If DateAdd("d", CDbl(daysBetweenChecks), lastCheck) > Date.Today Then
+        If DateAdd("d", daysBetweenChecks, lastCheck) > Date.Today Then
             '
             '   Auto update is still in the future; we're done
             '
@@ -540,14 +540,12 @@ Error_h:
             End If
 
         Else
-            Dim temp = containerButton
-
             Err.Clear()
 
             lineNo = 18
             axHost = New CAxHost()
             iPictureDisp = axHost.IPictureDispFromImage(buttonImage)
-            temp.Picture = iPictureDisp
+            containerButton.Picture = iPictureDisp
             iPictureDisp = Nothing
             axHost = Nothing
             buttonImage = Nothing
@@ -555,7 +553,7 @@ Error_h:
             lineNo = 20
             axHost = New CAxHost()
             iPictureDisp = axHost.IPictureDispFromImage(maskImage)
-            temp.Mask = iPictureDisp
+            containerButton.Mask = iPictureDisp
             iPictureDisp = Nothing
             axHost = Nothing
             maskImage = Nothing
@@ -667,7 +665,6 @@ Error_h:
         Dim cbcb As CommandBarButton
         Dim tempOnList As Collection(Of Object)
         Dim tempName As String
-        Dim temp As Boolean
 
         cbrToolbar = FindInspectorToolbar(olInsp)
         If Not cbrToolbar Is Nothing Then
@@ -678,8 +675,7 @@ Error_h:
             For idx = cbrc.Count To 1 Step -1
                 cbcb = cbrc.Item(idx)
                 If Not cbcb Is Nothing Then
-                    temp = Supplement.IsOnButtonList(cbcb, tempOnList, tempName)
-                    If Not temp Then
+                    If Not Supplement.IsOnButtonList(cbcb, tempOnList, tempName) Then
                         cbcb.Delete()
                     End If
                 End If
@@ -709,7 +705,7 @@ Error_h:
         On Error GoTo Error_h
         Dim returnValue As Boolean = False
         Dim idx As Integer
-        Dim moduleRecord As CUIElement
+        Dim uiElement As CUIElement
         Dim theList As Collection(Of Object)
         Dim ModuleInstance As IModuleAPI
 
@@ -720,27 +716,27 @@ Error_h:
         End If
 
         For idx = 0 To theList.Count - 1
-            moduleRecord = theList.Item(idx)
+            uiElement = theList.Item(idx)
             ' This is a prefix match: a button whose tooltip starts with the element's
             ' NaturalLanguageTooltip counts, e.g. "Send Later" matches "Send Later (Ctrl+L)". An
             ' empty NaturalLanguageTooltip matches every button.
-            If moduleRecord.NaturalLanguageTooltip = Left(cmdButton.TooltipText, Len(moduleRecord.NaturalLanguageTooltip)) Then
+            If uiElement.NaturalLanguageTooltip = Left(cmdButton.TooltipText, Len(uiElement.NaturalLanguageTooltip)) Then
                 If moduleRegistryName = "" Then
                     returnValue = True
-                    moduleRecord = Nothing
+                    uiElement = Nothing
                     Exit For
                 Else
-                    ModuleInstance = moduleRecord.YSModuleAPI
+                    ModuleInstance = uiElement.YSModuleAPI
                     If moduleRegistryName = ModuleInstance.RegistryName Then
                         returnValue = True
-                        moduleRecord = Nothing
+                        uiElement = Nothing
                         ModuleInstance = Nothing
                         Exit For
                     End If
                     ModuleInstance = Nothing
                 End If
             End If
-            moduleRecord = Nothing
+            uiElement = Nothing
         Next
 
         IsOnButtonList = returnValue
@@ -775,12 +771,12 @@ Error_h:
     Public Function ExtractTagType(ByRef cmdTag As String) As String
         'xxxx;SS:xxxxxxID
         Dim idx As Integer
-        Dim theId As String = Nothing
+        Dim theType As String = Nothing
 
         idx = InStr(1, cmdTag, ";SS", vbBinaryCompare)
-        If idx <> 0 Then theId = Mid(cmdTag, 1, idx - 1)
+        If idx <> 0 Then theType = Mid(cmdTag, 1, idx - 1)
 
-        ExtractTagType = theId
+        ExtractTagType = theType
     End Function
 
     Public Function FindInspectorMenu(ByRef olInspector As Inspector) As CommandBarPopup
@@ -888,7 +884,6 @@ Error_h:
         Dim idx As Integer
         Dim cbc As Object
         Dim tempOnList As Collection(Of Object)
-        Dim temp As Boolean
         Dim theTag As String
         Dim theId As String
 
@@ -903,8 +898,7 @@ Error_h:
                     theId = ExtractTagId(theTag)
                     cbc.Tag = theTag
                     If Left(theId, 3) = "SS:" Then
-                        temp = Supplement.IsOnMenuList(cbc, tempOnList)
-                        If Not temp AndAlso cbc.BuiltIn = False Then
+                        If Not Supplement.IsOnMenuList(cbc, tempOnList) AndAlso cbc.BuiltIn = False Then
                             cbc.Delete()
                         End If
                     End If
@@ -970,7 +964,6 @@ Error_h:
     Public Function IdentifyOutlookVersion(ByRef olApp As Microsoft.Office.Interop.Outlook.Application) As Boolean
         On Error GoTo Error_h
         Dim majorVersion As Integer
-        Dim theValue As String
 
         IdentifyOutlookVersion = True
         majorVersion = CInt(Left(olApp.Version, 2))
@@ -984,8 +977,7 @@ Error_h:
             m_usingOutlook2016 = True
         End If
 
-        theValue = olApp.Version
-        SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "OutlookVersion", theValue)
+        SaveSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "OutlookVersion", olApp.Version)
 
         Exit Function
 
@@ -1046,9 +1038,9 @@ Error_h:
         Dim olExplorer As Explorer
         Dim cbrToolbar As CommandBar
         Dim cbcb As CommandBarButton
-        Dim iconsWanted As Integer
+        Dim titlesWanted As Integer
 
-        iconsWanted = GetSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "ShowToolbarTitles", CStr(1))
+        titlesWanted = GetSetting(YSUtil_GetAppTitle(), "ElnetoSoftware", "ShowToolbarTitles", CStr(1))
 
         olExplorer = olApp.ActiveExplorer()
         If Not olExplorer Is Nothing Then
@@ -1058,12 +1050,12 @@ Error_h:
                     cbcb = cbrToolbar.Controls.Item(idx)
                     ' In Integer Or Boolean, True converts to -1, so idx = 1 makes the result
                     ' nonzero even when the setting is 0.
-                    If (iconsWanted Or (idx = 1)) Then
+                    If (titlesWanted Or (idx = 1)) Then
                         cbcb.Style = MsoButtonStyle.msoButtonIconAndCaption
                     Else
                         cbcb.Style = MsoButtonStyle.msoButtonIcon
                     End If
-                    If (iconsWanted Or (idx = 2)) Then
+                    If (titlesWanted Or (idx = 2)) Then
                         cbcb.BeginGroup = True
                     Else
                         cbcb.BeginGroup = False
