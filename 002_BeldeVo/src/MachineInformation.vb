@@ -176,7 +176,7 @@ Module MachineInformation
         On Error GoTo _errH
         Dim i As Integer
         Dim errLine As Integer
-        Dim rdoNamespace As Redemption.RDOSession
+        Dim rdoSession As Redemption.RDOSession
         Dim rdoStores As Redemption.RDOStores
         Dim rdoStore As Redemption.RDOStore
         Dim rdoExchangeStore As Redemption.RDOExchangeMailboxStore
@@ -185,11 +185,11 @@ Module MachineInformation
         Dim rdoDefaultFolder As Redemption.RDOFolder2
 
         errLine = 2
-        rdoNamespace = CreateObject("SSOutlook.SSRDOSession")
+        rdoSession = CreateObject("SSOutlook.SSRDOSession")
         ' Hands Outlook's own MAPI session to the Redemption session, so no second logon or
         ' profile choice takes place.
-        rdoNamespace.MAPIOBJECT = olNamespace.MAPIOBJECT
-        rdoStores = rdoNamespace.Stores
+        rdoSession.MAPIOBJECT = olNamespace.MAPIOBJECT
+        rdoStores = rdoSession.Stores
         ' Redemption collections are 1-based.
         For i = 1 To rdoStores.Count
             errLine = 4
@@ -287,7 +287,7 @@ _errH:
         ' The first error ends the listing. This message has no step label, so the last "Account:"
         ' line in the log shows which account failed.
         On Error GoTo _errHandler
-        Dim rdoNamespace As Redemption.RDOSession
+        Dim rdoSession As Redemption.RDOSession
         Dim rdoAccounts As Redemption.RDOAccounts
         Dim rdoAccount As Redemption.RDOAccount
         Dim rdoAddressEntry As Redemption.RDOAddressEntry
@@ -302,9 +302,9 @@ _errH:
 
         ' A separate Redemption session on the same Outlook MAPI session, as in
         ' GetStoreInformation.
-        rdoNamespace = CreateObject("SSOutlook.SSRDOSession")
-        rdoNamespace.MAPIOBJECT = olNamespace.MAPIOBJECT
-        rdoAccounts = rdoNamespace.Accounts
+        rdoSession = CreateObject("SSOutlook.SSRDOSession")
+        rdoSession.MAPIOBJECT = olNamespace.MAPIOBJECT
+        rdoAccounts = rdoSession.Accounts
         For i = 1 To rdoAccounts.Count
             rdoAccount = rdoAccounts.Item(i)
             Call WriteToLog(title:="MachineInformation",

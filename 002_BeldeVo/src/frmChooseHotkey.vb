@@ -42,7 +42,7 @@ Friend Class frmChooseHotkey
 		Dim keystrokeWanted As HookLibrary.KeyStroke
 		keystrokeWanted = New HookLibrary.KeyStroke
 		
-		'Simulate a hotkey press.  First, setup KeyStroke objects for our 2 hotkeys.
+		'Simulate a hotkey press.  First, build the KeyStroke from the boxes and the combo.
 		keystrokeWanted.Alt = chkAlt.Checked
 		keystrokeWanted.Ctrl = chkCtrl.Checked
 		keystrokeWanted.Shift = chkShft.Checked
@@ -79,7 +79,7 @@ Friend Class frmChooseHotkey
 		
 		newHotkeyKeyStroke = New HookLibrary.KeyStroke
 		
-		'Simulate a hotkey press.  First, setup KeyStroke objects for our 2 hotkeys.
+		'Simulate a hotkey press.  First, build the KeyStroke from the boxes and the combo.
 		
 		newHotkeyKeyStroke.Alt = chkAlt.Checked
 		newHotkeyKeyStroke.Ctrl = chkCtrl.Checked
@@ -151,11 +151,11 @@ Friend Class frmChooseHotkey
 		If m_hotkeyChosen.Ctrl = True Then chkCtrl.CheckState = System.Windows.Forms.CheckState.Checked
 		If m_hotkeyChosen.Alt = True Then chkAlt.CheckState = System.Windows.Forms.CheckState.Checked
 		
-		Dim lHotkeyCodeField As Integer
+		Dim hotkeyIndex As Integer
 		' A key that is not in the list gives -1 and leaves the combo blank.
-		lHotkeyCodeField = cboHotkey.FindStringExact(m_hotkeyChosen.KeyCode.ToString())
-		If lHotkeyCodeField < 0 Then lHotkeyCodeField = -1
-		cboHotkey.SelectedIndex = lHotkeyCodeField
+		hotkeyIndex = cboHotkey.FindStringExact(m_hotkeyChosen.KeyCode.ToString())
+		If hotkeyIndex < 0 Then hotkeyIndex = -1
+		cboHotkey.SelectedIndex = hotkeyIndex
 		lblHotkey.Text = CYSUtil.YSUtil_GetHotkeyDisplayText(m_hotkeyChosen)
 		
 		'Show the form modally
@@ -290,9 +290,9 @@ Friend Class frmChooseHotkey
 	
 	Private Sub frmChooseHotkey_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
 		Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
-		' 27 is Escape. KeyPreview lets the form see it before any control does, and going through
+		' KeyPreview lets the form see Escape before any control does, and going through
 		' cmdCancel_Click records Cancel.
-		If KeyAscii = 27 Then
+		If KeyAscii = Keys.Escape Then
 			cmdCancel_Click(cmdCancel, New System.EventArgs())
 		End If 
 		eventArgs.KeyChar = Chr(KeyAscii)

@@ -65,8 +65,8 @@ Friend Class frmIncompatibleAddInsWarning
 
     Private Sub frmIncompatibleAddInsWarning_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
-        ' 27 is Escape. KeyPreview on the form lets this run even while a child control has focus.
-        If KeyAscii = 27 Then
+        ' KeyPreview on the form lets this run even while a child control has focus.
+        If KeyAscii = Keys.Escape Then
             Me.Close()
         End If
         eventArgs.KeyChar = Chr(KeyAscii)

@@ -17,7 +17,7 @@ Friend Class frmMainWindow2
   Private m_initialModuleName As String
   Private m_lastHotHelp As String
   Private m_helpTexts As Dictionary(Of String, String)
-  ' Local string values read from language registry key.
+  ' Language strings read from the strings file.
   Private m_langStrings As Dictionary(Of String, String)
   Private m_singleModuleMode As Boolean
   Private m_singleModuleVerticalAdjustment As Integer
@@ -143,7 +143,7 @@ Friend Class frmMainWindow2
       ' Help\Mail Tools.pdf under the program folder.
       Dim helpFilePath As String = My.Application.Info.DirectoryPath & "\Help\" & theFriendlyName & ".pdf"
       WriteToLog("cmdHelp", "Loading " & helpFilePath, "Engine")
-      Dim Ret As Integer = ShellExecute(0, "Open", helpFilePath, "", "", 1)
+      ShellExecute(0, "Open", helpFilePath, "", "", 1)
     Catch
       CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware.cmdHelp_Click")
     End Try
@@ -188,9 +188,9 @@ Friend Class frmMainWindow2
     Dim choose As MsgBoxResult
     Dim theCurModule As CModuleRecord
     If cmdApply.Enabled Then
-      ' Style 3 is Yes/No/Cancel. Yes saves, and No reloads the panel's stored values and drops
+      ' Yes saves, and No reloads the panel's stored values and drops
       ' the edits. Cancel returns False so the caller keeps the current panel.
-      choose = MsgBox(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 88) & vbCrLf & CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 89) & vbCrLf & vbCrLf & CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 90), 3, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 91))
+      choose = MsgBox(CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 88) & vbCrLf & CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 89) & vbCrLf & vbCrLf & CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 90), MsgBoxStyle.YesNoCancel, CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 91))
       If choose = MsgBoxResult.Yes Then
         Call SaveCurrentModule()		' Save options
       ElseIf choose = MsgBoxResult.No Then
@@ -275,11 +275,11 @@ Friend Class frmMainWindow2
   Public Function CreatePropObject(ByRef PropFileName As String) As IModulePropAPI
     Try
       Dim propObj As IModulePropAPI = Nothing
-      Dim assemName As String
-      assemName = System.IO.Path.GetFileNameWithoutExtension(PropFileName) & ".UC1"
+      Dim propTypeName As String
+      propTypeName = System.IO.Path.GetFileNameWithoutExtension(PropFileName) & ".UC1"
       Dim theAssem As Reflection.Assembly
       theAssem = Reflection.Assembly.LoadFrom(PropFileName)
-      propObj = theAssem.CreateInstance(assemName)
+      propObj = theAssem.CreateInstance(propTypeName)
       Return propObj
     Catch
       CYSUtil.YSUtil_MsgBox("Error occurred loading " & PropFileName & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "ElnetoSoftware.CreatePropObject")
@@ -564,13 +564,13 @@ Friend Class frmMainWindow2
     End Try
   End Sub
 
-  Private Function EnableDisableModuleUI(ByRef moduleIndex As Integer, ByRef enable As Boolean) As Boolean
+  Private Function EnableDisableModuleUI(ByRef gridRow As Integer, ByRef enable As Boolean) As Boolean
     Dim theCurModule As CModuleRecord
     Dim theModule As IModuleAPI
     Dim isSuccess As Boolean = True
 
-    ' moduleIndex here is a grid row, hence the minus one.
-    theCurModule = SafeGetModule(moduleIndex - 1)
+    ' This is a grid row, not a module index, hence the minus one.
+    theCurModule = SafeGetModule(gridRow - 1)
     If Not theCurModule Is Nothing Then
       theModule = theCurModule.ModuleInstance
       Dim theProp As IModulePropAPI = GetNamedUIElement(theModule.RegistryName & "Prop")
@@ -674,7 +674,7 @@ Friend Class frmMainWindow2
     End If
   End Sub
 
-  Private Sub ShowHideModuleUI(ByRef moduleIndex As Integer, ByRef show_Renamed As Boolean)
+  Private Sub ShowHideModuleUI(ByRef moduleIndex As Integer, ByRef makeVisible As Boolean)
     Dim theCurModule As CModuleRecord
     Dim theModule As IModuleAPI
     Dim TheName As String
@@ -685,7 +685,7 @@ Friend Class frmMainWindow2
         TheName = theModule.RegistryName
         Dim propName As String = theModule.RegistryName & "Prop"
         Dim theProp As UserControl = GetNamedUIElement(propName)
-        theProp.Visible = show_Renamed
+        theProp.Visible = makeVisible
       End If
       theCurModule = Nothing
     Catch
@@ -777,38 +777,26 @@ Friend Class frmMainWindow2
   End Sub
 
   Private Sub cmdAbout_MouseMove(eventSender As Object, eventArgs As System.Windows.Forms.MouseEventArgs)
-    Dim Button As Short = eventArgs.Button \ &H100000
-    Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
     HandleMouseMove(cmdAbout.Name)
   End Sub
 
   Private Sub cmdPrefs_MouseMove(eventSender As Object, eventArgs As System.Windows.Forms.MouseEventArgs)
-    Dim Button As Short = eventArgs.Button \ &H100000
-    Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
     HandleMouseMove(cmdPrefs.Name)
   End Sub
 
   Private Sub cmdOk_MouseMove(eventSender As Object, eventArgs As System.Windows.Forms.MouseEventArgs)
-    Dim Button As Short = eventArgs.Button \ &H100000
-    Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
     HandleMouseMove(cmdOk.Name)
   End Sub
 
   Private Sub cmdApply_MouseMove(eventSender As Object, eventArgs As System.Windows.Forms.MouseEventArgs)
-    Dim Button As Short = eventArgs.Button \ &H100000
-    Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
     HandleMouseMove(cmdApply.Name)
   End Sub
 
   Private Sub cmdCancel_MouseMove(eventSender As Object, eventArgs As System.Windows.Forms.MouseEventArgs)
-    Dim Button As Short = eventArgs.Button \ &H100000
-    Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
     HandleMouseMove(cmdCancel.Name)
   End Sub
 
   Private Sub frmMainWindow_MouseMove(eventSender As Object, eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
-    Dim Button As Short = eventArgs.Button \ &H100000
-    Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
     HandleMouseMove(Me.Name)
   End Sub
 
@@ -824,8 +812,7 @@ Friend Class frmMainWindow2
   ' + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + + +
   Private Sub frmMainWindow_KeyPress(eventSender As Object, eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
     Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
-    ' esc key
-    If KeyAscii = 27 Then
+    If KeyAscii = System.Windows.Forms.Keys.Escape Then
       ' Esc goes through Cancel, so it only hides the window.
       cmdCancel_Click(cmdCancel, New EventArgs())
     End If

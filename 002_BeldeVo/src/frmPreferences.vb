@@ -188,13 +188,11 @@ Private Sub cmdSendToSupport_Click(ByVal eventSender As System.Object, ByVal eve
     On Error Resume Next
     Dim objMsg As Outlook.MailItem
     Dim sFilePathName As String
-    Dim lPointer As Integer
     Dim sBitNess As String
 
     Dim sOutlookBitness As String
     MachineInformation.LogMachineInformation(m_engine.olApp)
-    ' 0 is the Outlook item type for a mail message.
-    objMsg = m_engine.olApp.CreateItem(0)
+    objMsg = m_engine.olApp.CreateItem(Outlook.OlItemType.olMailItem)
 
     sFilePathName = txtLogFilePathName.Text
 
@@ -206,8 +204,7 @@ Private Sub cmdSendToSupport_Click(ByVal eventSender As System.Object, ByVal eve
     objMsg.Recipients.Add("TechSupport@helpdesk.example")
     
     ' IntPtr.Size is 8 in a 64-bit process, so both labels describe the running process.
-    lPointer = System.IntPtr.Size()
-    If lPointer = 8 Then
+    If System.IntPtr.Size = 8 Then
         sBitNess = " (64-bit)"
     Else
         sBitNess = " (32-bit)"
@@ -300,7 +297,7 @@ End Sub
 Private Sub frmPreferences_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
 Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
           ' KeyPreview is on, so Escape anywhere on the form acts as Cancel.
-          If KeyAscii = 27 Then
+          If KeyAscii = Keys.Escape Then
                cmdCancel_Click(cmdCancel, New System.EventArgs())
           End If
           eventArgs.KeyChar = Chr(KeyAscii)
@@ -332,14 +329,10 @@ End Sub
     End Sub
 
     Private Sub cmdApply_Click(sender As Object, e As EventArgs) Handles cmdApply.Click
-        Dim parentForm As Object
-
         SaveSetting("ElnetoSoftware", "ElnetoSoftware", "ThemeName", cmbThemePicker.Text)
         YSUtil_SetTheme(Me)
-        parentForm = MeParent
         ' The theme is applied to this form and then to the parent form held in MeParent.
-        YSUtil_SetTheme(parentForm)
-        MeParent = parentForm
+        YSUtil_SetTheme(MeParent)
 
     End Sub
 End Class

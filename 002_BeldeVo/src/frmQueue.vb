@@ -181,16 +181,16 @@ Public Class frmQueue
                 Try
                     AddinTable.Clear()
 
-                    For Each sub1 As CSubscription In ListOfSubscribers
+                    For Each subscription As CSubscription In ListOfSubscribers
                         Dim row As DataRow = AddinTable.NewRow()
-                        row("Add-in") = sub1.Subscriber.RegistryName
-                        row("Status") = sub1.Status
+                        row("Add-in") = subscription.Subscriber.RegistryName
+                        row("Status") = subscription.Status
                         ' This is stored as text, so sorting the column orders "10" before "9".
-                        row("Folder Count") = sub1.m_list.Count.ToString()
+                        row("Folder Count") = subscription.m_list.Count.ToString()
 
                         'Add directories
                         Dim folderList As String = String.Empty
-                        For Each folder As CFolder In sub1.m_list
+                        For Each folder As CFolder In subscription.m_list
                             ' Every name gets a trailing "; ", for example "Inbox; Sent; ". With
                             ' no folders the cell is empty.
                             folderList &= folder.Name & "; "
